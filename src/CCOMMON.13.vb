@@ -43,16 +43,16 @@ Partial Friend Class CCOMMON
         Dim alRecord As New ArrayList
 
         Dim sDato As String = oArg.Item(1)
-        Dim sKInterfaccia As String = GetValue("SE.OUT.classkz")
+        Dim sKInterfaccia As String = O.GetValue("SE.OUT.classkz")
 
         'MODELLO DI CARROZZERIA
-        Dim sTipoBatteria As Integer = GetValue("SE.OUT.intheight")         '"ACO-3C-R50"
-        Dim sLarghezzaBatteria As Integer = GetValue("SE.OUT.intwidth")          '"ACO-3C-R50"
+        Dim sTipoBatteria As Integer = O.GetValue("SE.OUT.intheight")         '"ACO-3C-R50"
+        Dim sLarghezzaBatteria As Integer = O.GetValue("SE.OUT.intwidth")          '"ACO-3C-R50"
 
         '12/2018
         Dim iTipoBatteria As Integer = 0
 
-        Dim sFabID As Integer = GetValue("SE.CO1.OUT.FAB.fabid")
+        Dim sFabID As Integer = O.GetValue("SE.CO1.OUT.FAB.fabid")
         '############################################################################################################################
 
         'CORREZIONI PER TUBE/TUBE SPACER/INTERLEAVING
@@ -78,21 +78,21 @@ Partial Friend Class CCOMMON
         End Select
 
         'ESTRAGGO I DATI TECNICI DEL PACCHETTO
-        Dim sTipoFin As String = GetValue(sCorrezioneSulPrefisso & "wtname")
-        Dim sNumRow As String = GetValue(sCorrezioneSulPrefisso & "rows")
-        Dim iNipp As Integer = GetValue(sCorrezioneSulPrefisso & "conin")              'iNippFakePezzi
-        Dim iStatorHeight As Integer = GetValue(sCorrezioneSulPrefisso & "height")
-        Dim iStatorCirc As Integer = GetValue(sCorrezioneSulPrefisso & "circ")
-        Dim iWTID As Integer = GetValue(sCorrezioneSulPrefissoIN & "wtid")
-        Dim dNip As Integer = GetValue(sCorrezioneSulPrefisso & "conin")              'iNippFinitoInMm
-        Dim iTubeRow As Integer = GetValue(sCorrezioneSulPrefisso & "rows")
-        Dim dTubeDiam = GetValue(sCorrezioneSulPrefisso & "deptht")
-        Dim iStatorWidth As Integer = GetValue(sCorrezioneSulPrefisso & "width")
-        Dim iStatorRows As Integer = GetValue(sCorrezioneSulPrefisso & "rlg")
-        Dim sPricer As Double = GetValue(sCorrezioneSulPrefisso & "price")
-        Dim iCoilMatid As Integer = GetValue(sCorrezioneSulPrefissoIN & "matid3")
-        Dim sStatorGeo As String = GetValue(sCorrezioneSulPrefisso & "geo")
-        Dim sStatorClass As String = GetValue(sCorrezioneSulPrefisso & "classkz")
+        Dim sTipoFin As String = O.GetValue(sCorrezioneSulPrefisso & "wtname")
+        Dim sNumRow As String = O.GetValue(sCorrezioneSulPrefisso & "rows")
+        Dim iNipp As Integer = O.GetValue(sCorrezioneSulPrefisso & "conin")              'iNippFakePezzi
+        Dim iStatorHeight As Integer = O.GetValue(sCorrezioneSulPrefisso & "height")
+        Dim iStatorCirc As Integer = O.GetValue(sCorrezioneSulPrefisso & "circ")
+        Dim iWTID As Integer = O.GetValue(sCorrezioneSulPrefissoIN & "wtid")
+        Dim dNip As Integer = O.GetValue(sCorrezioneSulPrefisso & "conin")              'iNippFinitoInMm
+        Dim iTubeRow As Integer = O.GetValue(sCorrezioneSulPrefisso & "rows")
+        Dim dTubeDiam = O.GetValue(sCorrezioneSulPrefisso & "deptht")
+        Dim iStatorWidth As Integer = O.GetValue(sCorrezioneSulPrefisso & "width")
+        Dim iStatorRows As Integer = O.GetValue(sCorrezioneSulPrefisso & "rlg")
+        Dim sPricer As Double = O.GetValue(sCorrezioneSulPrefisso & "price")
+        Dim iCoilMatid As Integer = O.GetValue(sCorrezioneSulPrefissoIN & "matid3")
+        Dim sStatorGeo As String = O.GetValue(sCorrezioneSulPrefisso & "geo")
+        Dim sStatorClass As String = O.GetValue(sCorrezioneSulPrefisso & "classkz")
 
         '01/2018 Modifica per calcolo DIN Mobile
         Dim dDinMob As Integer = FA_LarghezzaBB(oArg)
@@ -106,7 +106,7 @@ Partial Friend Class CCOMMON
         ' bTanica is set only for class CH1 with medte above 110. It changes PRESSIONI and
         ' TEMPLIMIT for fabid 20 and 53.
         If sStatorClass = "CH1" Then
-            dFilTempo = GetValue(sCorrezioneSulPrefisso & "medte")
+            dFilTempo = O.GetValue(sCorrezioneSulPrefisso & "medte")
             If dFilTempo > 110 Then
                 bTanica = True
             End If
@@ -216,7 +216,7 @@ Partial Friend Class CCOMMON
 
                 ' The CH3 surcharge is added on top of any material 6 surcharge. For example, rlg
                 ' 45 adds 375, and anything up to 30 adds 285.
-                If GetValue(sCorrezioneSulPrefisso & "classkz") = "CH3" Then
+                If O.GetValue(sCorrezioneSulPrefisso & "classkz") = "CH3" Then
                     Select Case iStatorRows
                         Case Is <= 30                                                            'Da valuatre prezzi
                             iPrice += 285
@@ -342,8 +342,8 @@ Partial Friend Class CCOMMON
                 Else
                     sValue = 65
                 End If
-                If GetValue(sCorrezioneSulPrefisso & "classkz") = "CH3" Then
-                    If ListID("CO.AC", "OUT.textext", "LCOLL") = 0 Then
+                If O.GetValue(sCorrezioneSulPrefisso & "classkz") = "CH3" Then
+                    If O.ListID("CO.AC", "OUT.textext", "LCOLL") = 0 Then
                         ' CH3 without an LCOLL collector centres the coil in the casing. For
                         ' example, (1200 - 10 - 1000) / 2 = 95. CInt rounds halves to even, so
                         ' 94,5 gives 94, and negative results are floored at 0.
@@ -374,7 +374,7 @@ Partial Friend Class CCOMMON
                         ' and 160 up to 1. Thicker tubes or other geometries give "ERROR". tubethk
                         ' is read only on this path.
                         If bTanica Then  '10993
-                            Dim dSpessTubo As Double = GetValue(sCorrezioneSulPrefisso & "WTP.tubethk")
+                            Dim dSpessTubo As Double = O.GetValue(sCorrezioneSulPrefisso & "WTP.tubethk")
                             If dSpessTubo <= 0.5 And sStatorGeo = "25" Then
                                 sValue = "-10 / 140"
                             ElseIf dSpessTubo <= 0.4 And sStatorGeo = "30" Then
@@ -464,8 +464,8 @@ Partial Friend Class CCOMMON
                 End If
 
                 ' Same CH3 centring and the same fabid 40 override as SPFORCINE.
-                If GetValue(sCorrezioneSulPrefisso & "classkz") = "CH3" Then
-                    If ListID("CO.AC", "OUT.textext", "LCOLL") = 0 Then
+                If O.GetValue(sCorrezioneSulPrefisso & "classkz") = "CH3" Then
+                    If O.ListID("CO.AC", "OUT.textext", "LCOLL") = 0 Then
                         sValue = CInt((sLarghezzaBatteria - 10 - iStatorWidth) / 2)
                         If sValue < 0 Then sValue = 0
                     End If
@@ -509,14 +509,14 @@ Partial Friend Class CCOMMON
             Case "VARIAZIONE"
                 ' An empty or missing scode makes VARIAZIONE return "" at once. That early return
                 ' skips setting "/OK".
-                Dim scode As String = GetValue("CO.INP.scode")
+                Dim scode As String = O.GetValue("CO.INP.scode")
 
                 If scode IsNot Nothing AndAlso scode.Length > 0 Then
 
                     ' ERH parses the first ";"-separated part of scode and ERC parses the second,
                     ' so ERC needs at least one ";" or the index throws. Other classes parse the
                     ' whole string. A parse failure returns "" without "/OK".
-                    Select Case GetValue("SE.OUT.classkz")
+                    Select Case O.GetValue("SE.OUT.classkz")
                         Case "ERH"
                             If Not Integer.TryParse(Split(scode, ";")(0), dTubeDiam) Then
                                 Return ""

@@ -6,7 +6,6 @@ Partial Friend Class CCOMMON
 
 #Region "Variabili MODIFICA QUI"
 
-    Private ReadOnly Property O As CAclMkrHelper
 #End Region
 
     Function FA_I_BFRAMETYPE(sRitorno As String, Optional dPiano As Integer = 0) As Object

@@ -341,7 +341,7 @@ Partial Friend Class CCOMMON
 
         If oArg.Item(1) = "TIMEA" Then
             ' CInt rounds half to even.
-            vRetVal = Fa_Kit_Giunzione_TIMEA(TempoIn.Minuti, CInt(vDSHeight), CInt(vDSWidth))
+            vRetVal = CondiviseF.Fa_Kit_Giunzione_TIMEA(TempoIn.Minuti, CInt(vDSHeight), CInt(vDSWidth))
 
         End If
         oArg.Command = "/OK"

@@ -1,7 +1,6 @@
 Imports System.Math
 
 Partial Friend Class CCOMMON
-    Private ReadOnly Property O As airCalcMacroWrapper.CAclMkrHelper
 
     Public Function SK_SOUNDATTENUATORSET(ByVal oArg) 'as String
         dH = O.GetValue("SE.OUT.IntHeight")

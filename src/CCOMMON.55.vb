@@ -11,6 +11,24 @@ Partial Friend Class CCOMMON
 		
 	End Function
 	
+	''' <summary>
+	''' Kilograms per square metre of material iMat at thickness sCode, in tenths of a mm; 999 is a
+	''' bought-in item, whose weight per piece is the material's own MatKg.
+	''' </summary>
+	Function FA_MATID(iMat, sCode) As Double
+		If sCode = 999 Then Return i_MATKG(iMat, 1)
+		Return i_MATKG(iMat, sCode / 10)
+	End Function
+	
+	''' <summary>
+	''' Price per kilogram of material iMat (per piece for a bought-in item, 999), from MatPrice of
+	''' the host's material table; material 0 is the section's material, as for i_MATKG.
+	''' </summary>
+	Function FA_I_MATPR(iMat, sCode) As Double
+		If iMat = 0 Then iMat = i_MATID()
+		Return O.ToVal(O.Lookup("MatPrice", "tblMat", "MatID=" & iMat))
+	End Function
+	
 	
 	Function MATCOD(oArg)
 		'=============================================================================== FUNZIONE MATERIALA CODICE

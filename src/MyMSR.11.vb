@@ -274,12 +274,12 @@ Partial Public Class MyMSR
                         End If
                         ' A non-empty voltage (index 3) marks a match; the other indexes give
                         ' brand (1), phases (2), frequency (4) and current (6).
-                        If Condivise.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 3) <> String.Empty Then
-                            brandDeviceRc = Condivise.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 1)
-                            vl = Condivise.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 3)
-                            phs = Condivise.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 2)
-                            ip = Condivise.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 6)
-                            fq = Condivise.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 4)
+                        If Condivise_.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 3) <> String.Empty Then
+                            brandDeviceRc = Condivise_.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 1)
+                            vl = Condivise_.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 3)
+                            phs = Condivise_.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 2)
+                            ip = Condivise_.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 6)
+                            fq = Condivise_.CondiviseF.HovalRotRec(brn_mdl, sizeFanRecupHr, 4)
                             ' For example 3 phases at 400 V gives "Velocità costante 3x400V".
                             group = "Velocità costante " & phs & "x" & vl & "V"
                         Else

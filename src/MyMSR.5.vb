@@ -1061,7 +1061,7 @@ Partial Public Class MyMSR
 
                                 ' An empty result from the lookup in mode 3 raises a warning and
                                 ' forces the neutral.
-                                If HovalRotRec(rec, reg, 3) = String.Empty Then
+                                If CondiviseF.HovalRotRec(rec, reg, 3) = String.Empty Then
 
                                     warningAllert = True
                                     Select Case SistemaAircalc.idLanguage

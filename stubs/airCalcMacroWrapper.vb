@@ -96,6 +96,7 @@ Namespace airCalcMacroWrapper
                     Case "prices" : Prices(sKey) = ToVal(sVal)
                     Case "kg" : Weights(sKey) = ToVal(sVal)
                     Case "times" : Times(sKey) = ToVal(sVal)
+                    Case "resources" : Resources(sKey) = Path.Combine(Path.GetDirectoryName(Path.GetFullPath(sPath)), sVal)
                     Case Else : Throw New FormatException("Unknown section: " & sSection)
                 End Select
             Next
@@ -208,8 +209,46 @@ Namespace airCalcMacroWrapper
             Return Execute("GETACTID", sCollection)
         End Function
 
-        Public Function Translate(ByVal sText As String) As String
+        ''' <summary>The host translates texts into the user's language; here every text stays as it is.</summary>
+        Public Function Translate(ByVal sText As String, Optional ByVal bFromClass As Boolean = False) As String
             Return sText
+        End Function
+
+        ''' <summary>A host expression: its {...} tokens resolved; a number as a number.</summary>
+        Public Function ExecuteSingleLine(ByVal oExpression As Object) As Object
+            Dim oResult As Object = ExecuteString(ToStr(oExpression))
+            If TypeOf oResult Is String AndAlso IsNumeric(oResult) Then Return ToVal(oResult)
+            Return oResult
+        End Function
+
+        ''' <summary>The script builder for the host's model changes (accessories, rooms).</summary>
+        Public ReadOnly Property Scrp As New CScript
+
+        ''' <summary>Scripts handed to the host, in order; the host runs them without error.</summary>
+        Public ReadOnly Scripts As New List(Of String)
+
+        Public Function ExecuteScript(ByVal sScript As String) As Boolean
+            Scripts.Add(sScript)
+            Return True
+        End Function
+
+        ''' <summary>Asks the host to recalculate; True would mean errors, and the stand-in has none.</summary>
+        Public Function CalculateEx(ByVal sCollection As String, ByVal iId As Integer, ByVal sMode As String) As Boolean
+            CalcFlags.Add("calculate " & sCollection & " " & iId & " " & sMode)
+            Return False
+        End Function
+
+        Public Function LoadCodGenScriptLines(ByVal oName As Object, ByVal oKind As Object) As Object
+            Return Execute("LoadCodGenScriptLines", oName, oKind)
+        End Function
+
+        ''' <summary>Files that the host keeps as resources: [resources] NAME = path, beside the data file.</summary>
+        Public ReadOnly Resources As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+
+        Public Function GetResourceFileFromMemory(ByVal sName As String) As Byte()
+            Dim sPath As String = Nothing
+            If Not Resources.TryGetValue(sName, sPath) Then Return Nothing
+            Return File.ReadAllBytes(sPath)
         End Function
 
         Public Sub SetCalcFlagToCalc(ByVal sCollection As String, Optional ByVal oId As Object = Nothing)
@@ -350,6 +389,31 @@ Namespace airCalcMacroWrapper
 #End Region
     End Class
 
+    ''' <summary>Builds a host script line by line: accessories (AC) and rooms (RT) added and removed.</summary>
+    Public Class CScript
+        Private ReadOnly mLines As New List(Of String)
+
+        Public Sub CPClear()
+            mLines.Clear()
+        End Sub
+
+        Public Sub ACAdd(ByVal sOwner As String, ByVal iPropertyId As Integer, ByVal dQty As Double, ByVal sCode As String, Optional ByVal sText As String = "")
+            mLines.Add(String.Join(";", "ACADD", sOwner, iPropertyId, dQty, sCode, sText))
+        End Sub
+
+        Public Sub ACRemove(ByVal sId As String)
+            mLines.Add("ACREMOVE;" & sId)
+        End Sub
+
+        Public Sub RTAdd(ByVal sOwner As String, ByVal sKind As String, ByVal sSide As String, ByVal iProgram As Integer)
+            mLines.Add(String.Join(";", "RTADD", sOwner, sKind, sSide, iProgram))
+        End Sub
+
+        Public Function CPGetScript() As String
+            Return String.Join(vbCrLf, mLines)
+        End Function
+    End Class
+
     ''' <summary>The host's model access (O.Mkr): its collections and its database.</summary>
     Public Class CMkr
         Private ReadOnly mHost As CAclMkrHelper
@@ -371,6 +435,17 @@ Namespace airCalcMacroWrapper
                 Return Me
             End Get
         End Property
+
+        ''' <summary>The host's languages: SystemLanguageID is the value SYS.LanguageID.</summary>
+        Public ReadOnly Property TLng As CMkr
+            Get
+                Return Me
+            End Get
+        End Property
+
+        Public Function SystemLanguageID() As Object
+            Return mHost.GetValue("SYS.LanguageID")
+        End Function
 
         ''' <summary>
         ''' Runs "SELECT fields FROM table [WHERE condition] [ORDER BY field]" on a host table and
@@ -397,6 +472,17 @@ Namespace airCalcMacroWrapper
         Friend Sub New(ByVal host As CAclMkrHelper)
             mHost = host
         End Sub
+
+        Public ReadOnly Property Helper As CMtu
+            Get
+                Return Me
+            End Get
+        End Property
+
+        ''' <summary>The air position of a room unit, the host function RetrieveRTAirPos (supply or return).</summary>
+        Public Function RetrieveRTAirPos(ByVal iIndex As Integer, ByVal bSupply As Boolean) As Object
+            Return mHost.Execute("RetrieveRTAirPos", iIndex, bSupply)
+        End Function
 
         ''' <summary>The ids of a collection (CO, SE, RT...), comma-separated: the first column of its table.</summary>
         Public Function GetCollectionIDsEx(ByVal sCollection As String) As String
