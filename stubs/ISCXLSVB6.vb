@@ -11,14 +11,12 @@ Namespace ISCXLSVB6
     Public Class CXls
         Private mBook As XLWorkbook
         Private mSheet As IXLWorksheet
-        Private mPath As String = ""
 
         ''' <summary>Opens a workbook file and its worksheet by name; False when either can't be opened.</summary>
         Public Function OpenSheet(ByVal sPath As String, ByVal sSheet As String, Optional ByVal bReadOnly As Boolean = False, Optional ByVal sPassword As String = "") As Boolean
             CloseSheet()
             Try
                 mBook = New XLWorkbook(sPath)
-                mPath = sPath
                 Return OpenWorkSheet(sSheet)
             Catch ex As Exception
                 Return False
@@ -48,10 +46,8 @@ Namespace ISCXLSVB6
             CloseSheet()
             If sPath.ToUpperInvariant = "NEW" Then
                 mBook = New XLWorkbook
-                mPath = ""
             Else
                 mBook = New XLWorkbook(sPath)
-                mPath = sPath
             End If
             Return True
         End Function
@@ -71,7 +67,7 @@ Namespace ISCXLSVB6
 
         Public Property Cell(ByVal sAddress As String) As Object
             Get
-                Return ValueOf(mSheet.Cell(sAddress))
+                Return mSheet.Cell(sAddress).Value
             End Get
             Set(ByVal value As Object)
                 For Each oCell As IXLCell In mSheet.Range(sAddress).Cells(False)
@@ -82,7 +78,7 @@ Namespace ISCXLSVB6
 
         Public Property CellIndex(ByVal iRow As Integer, ByVal iCol As Integer) As Object
             Get
-                Return ValueOf(mSheet.Cell(iRow, iCol))
+                Return mSheet.Cell(iRow, iCol).Value
             End Get
             Set(ByVal value As Object)
                 Store(mSheet.Cell(iRow, iCol), value)
@@ -96,10 +92,6 @@ Namespace ISCXLSVB6
                 Return If(oRow Is Nothing, 0, oRow.RowNumber)
             End Get
         End Property
-
-        Private Shared Function ValueOf(ByVal oCell As IXLCell) As Object
-            Return oCell.Value
-        End Function
 
         Private Shared Sub Store(ByVal oCell As IXLCell, ByVal value As Object)
             Dim d As Double
@@ -133,11 +125,10 @@ Namespace ISCXLSVB6
             End Try
         End Function
 
-        ''' <summary>Saves the workbook to another file, which becomes its file; the format is the file's extension.</summary>
+        ''' <summary>Saves the workbook to another file; the format is the file's extension.</summary>
         Public Function SaveSheetAs(ByVal sPath As String, ByVal iFormat As Integer) As Boolean
             Try
                 mBook.SaveAs(sPath)
-                mPath = sPath
                 Return True
             Catch ex As Exception
                 Return False
@@ -148,7 +139,6 @@ Namespace ISCXLSVB6
             If mBook IsNot Nothing Then mBook.Dispose()
             mBook = Nothing
             mSheet = Nothing
-            mPath = ""
         End Sub
 
         Public Sub CloseWorkSheet()
