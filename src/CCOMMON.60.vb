@@ -529,8 +529,8 @@ Partial Friend Class CCOMMON
 
         ElseIf Rule = "Height" Then
             Dim SPHeight As Integer = O.GetValue("SE" & BSE & ".OUT.intheight")
-            Dim HCI As Integer = O.ExecuteString("{M:FA_HCIHCSBB;HCI}")
-            Dim HCS As Integer = O.ExecuteString("{M:FA_HCIHCSBB;HCS}")
+            Dim HCI As Integer = O.ExecuteString("{M:FA_DatiBatteria;HCI}")
+            Dim HCS As Integer = O.ExecuteString("{M:FA_DatiBatteria;HCS}")
             Dim TypeWTG As Integer = O.Lookup("WtgGeoH", "tblWtGrp", "WtgID=" & O.Lookup("WtgID", "tblWtBase", "WtID=" & O.GetValue("CO" & nBSE & ".INP" & Tip & "wtid")))
             Dim Alac As Integer = O.GetValue("CO" & nBSE & ".OUT" & Tip & "rlg")
             Dim FlagVTS As Boolean = O.ExecuteString("{MI:LISTTEST;CO.AC;OUT.textext;DRAINS}")

@@ -152,7 +152,7 @@ Partial Friend Class CCOMMON
             ListSectionTmp = Split(O.GetValue("SE" & ListSectAll(nSe) & ".sc"), ",")
             ' j is the air direction of the section. With j = 1, onside 1 counts on the left and
             ' onside 2 on the right; any other j swaps them.
-            j = CInt(O.ExecuteString("{M:SEAIRDIR;" & O.GetValue("SE" & ListSectAll(nSe) & ".un") & ";" & ListSectAll(nSe) & "}"))
+            j = CInt(O.ExecuteString("{MI:SEAIRDIR;" & O.GetValue("SE" & ListSectAll(nSe) & ".un") & ";" & ListSectAll(nSe) & "}"))
 
             ' With MSR active, 120 mm is reserved on the bypass side of every section before the
             ' parts are scanned.

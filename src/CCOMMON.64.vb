@@ -567,11 +567,11 @@ Partial Class CCOMMON
         strRetVal = strRetVal & "@F24#" & O.ExecuteString("{M:FA_ParametriBA;FUNZ}") & "-" & O.ExecuteString("{SE.CO1.INP.REFID,FT}")
 
         ''@F25#12R-P-4135-118
-        strRetVal = strRetVal & "@F25#" & O.ExecuteString("{M:FA_HCIHCSBB;HCI}")
+        strRetVal = strRetVal & "@F25#" & O.ExecuteString("{M:FA_DatiBatteria;HCI}")
 
 
         ''@F26#12R-P-4135-118
-        strRetVal = strRetVal & "@F26#" & O.ExecuteString("{M:FA_HCIHCSBB;HCS}")
+        strRetVal = strRetVal & "@F26#" & O.ExecuteString("{M:FA_DatiBatteria;HCS}")
 
 
         Return strRetVal

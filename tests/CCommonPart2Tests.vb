@@ -1,0 +1,134 @@
+''' <summary>The CCOMMON commands of CCOMMON.33-64, run through Execute on data/ccommon2.txt.</summary>
+Public Class CCommonPart2Tests
+    ' Material 1 (the section's) weighs 7.85 kg per m² and mm and costs 2.5 a kg; material 2 weighs 8.
+    Private Const Kg1 As Double = 7.85, Pr1 As Double = 2.5, Kg2 As Double = 8
+
+    Private Shared Function Host() As HostRun
+        Return New HostRun("ccommon2.txt")
+    End Function
+
+    <Fact>
+    Public Sub FanSectionCostWeightAndLabourTime()
+        Dim h = Host()
+        ' Radial fan size 400 in a 1000 x 800 section: a 0.996 x 0.188 sheet of 2 mm twice, the
+        ' 0.996 x 0.796 inlet panel of 1.5 mm.
+        Dim dKg As Double = 0.996 * 0.188 * Kg1 * 2 * 2 + 0.996 * 0.796 * Kg1 * 1.5
+        Assert.Equal(Math.Round(dKg * Pr1, 2), CDbl(h.Run("FA_Vent_PF", "PREZZO")), 6)
+        Assert.Equal(Math.Round(dKg, 2), CDbl(h.Run("FA_Vent_PF", "PESO")), 6)
+        Assert.Equal(42.0, CDbl(h.Run("FA_Vent_PF", "TIMEA")))
+        Assert.Equal("/OK", h.LastArg.Command)
+        h.Host.Values("CO.INP.fsdesign") = 1.0
+        Assert.Equal(109.0, CDbl(h.Run("FA_Vent_PF", "TIMEA")))
+    End Sub
+
+    <Fact>
+    Public Sub CasingPartsListWeighsTheDrainPan()
+        ' (1000 + 2 x 50) x (600 + 2 x 50 + 45) mm of 1.5 mm sheet of material 2.
+        Assert.Equal(CStr(Math.Round(1.1 * 0.745 * Kg2 * 1.5)), Host().Run("SK_DRAINPAN"))
+    End Sub
+
+    <Fact>
+    Public Sub PulleyPriceAddsBeltsPulleysAndBushes()
+        Dim h = Host()
+        Assert.Equal("106.5", h.Run("PULPRICE")) ' 2 belts of 12.5, pulleys 40 + 25, bushes 9 + 7.5
+        h.Host.Prices.Remove("BU-1610")
+        Assert.Equal("", h.Run("PULPRICE"))
+    End Sub
+
+    <Fact>
+    Public Sub MaterialsPanelsAndRoof()
+        Dim h = Host()
+        Assert.Equal("12.5", h.Run("PANELQM", 1))
+        Assert.Equal("8", h.Run("PANELQM", 2))
+        h.Host.Functions("SEMAT;MatID3") = 1.0
+        h.Host.Values("SE.INP.Thk3") = 0.8
+        Assert.Equal("20.5", h.Run("PANELQM", 1))
+        Assert.Equal("0", h.Run("PANELQM", 2))
+        Assert.Equal("MAT-AISI", h.Run("MATCOD", 2))
+        ' Roof 1.2 x 3.0 m with an overhang on side 5: (1.2 + 0.1) x (3.0 + 0.05) x 1.1.
+        Assert.Equal(CStr(Math.Round(1.3 * 3.05 * 1.1, 2)), h.Run("ROOFDATA", "QM"))
+    End Sub
+
+    <Fact>
+    Public Sub ProfilesAndCasingAssemblyTime()
+        Dim h = Host()
+        ' Unit 1200 x 1000 x 3000, corners of 60: (1.14 + 0.94) x 4 + 2.94 x 4 m.
+        Assert.Equal("20.08", h.Run("PROFILELEN"))
+        Assert.Equal("19.14", h.Run("PROFILEKG"))
+        ' Panels 10 m² x 6, profile 20.08 m x 2, 7 omega pieces x 1.5, rounded up.
+        Assert.Equal(CStr(Math.Ceiling(10 * 6 + 20.08 * 2 + 7 * 1.5)), h.Run("CASINGASSTIME"))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningDetailDoorAndDrainPan()
+        Dim h = Host()
+        Assert.Equal("230;190;115;95", h.Run("GETOPDETAILX", 1000, 800))
+        h.Host.Values("OP.OUT.ClassKz") = "C"
+        Assert.Equal("230;0;65;115", h.Run("GETOPDETAILX", 1000, 800))
+        Assert.Equal(450, h.Run("FA_DoorFT")) ' 100 + 300 - 25 + 40 = 415
+        Assert.Equal("0", h.Run("SetDrainPan"))
+    End Sub
+
+    <Fact>
+    Public Sub FieldValidatorsRoundSizesToTheGrid()
+        Dim h = Host()
+        Assert.Equal("CHANGE", h.Run("WIZ00E_FieldValidate", "un1.us.sizeb", 500))
+        Assert.Equal(620.0, h.Host.GetValue("un1.us.sizeb"))
+        Assert.Equal("CHANGE", h.Run("WIZ00E_FieldValidate", "un1.us.sizeh", 1000))
+        Assert.Equal(1050.0, h.Host.GetValue("un1.us.sizeh"))
+        Assert.Equal("OK", h.Run("WIZ00E_FieldValidate", "un1.us.name", 500))
+        Assert.Equal("OK", h.Run("WIZ00_FormAfterSave"))
+        Assert.Equal(160, h.Host.GetValue("GD.SER.RsL"))
+    End Sub
+
+    <Fact>
+    Public Sub TransportEnvelopeCountsDoorsOnTheAirSide()
+        Dim h = Host()
+        ' Fan section 2100 wide, door 150 and damper 250 on side 2, air direction 2: 2350 fits a truck (2400).
+        Assert.False(h.Run("FA_IngombroTotLaterale"))
+        ' Air direction 1 puts them on the right and the joint's 130 on the left: 2480.
+        h.Host.Functions("SEAIRDIR;1;2") = 1.0
+        Assert.True(h.Run("FA_IngombroTotLaterale"))
+    End Sub
+
+    <Fact>
+    Public Sub FanInletGuardTestPointsAndPressureLimit()
+        Dim h = Host()
+        Assert.False(h.Run("FA_FanGuard"))
+        Assert.Equal({"ACADD;CO3;1167;1;INLETVF;"}, h.Host.Scripts)
+        Assert.False(h.Run("FA_PTS_AfterFan", "value"))
+        h.Host.Values("UN.SE-1.OUT.classkz") = "L"
+        h.Host.Values("UN.SE-2.OUT.classkz") = "VF"
+        Assert.Equal(7, h.Run("FA_PTS_AfterFan", "value"))
+        ' Fan 900 Pa less 200 - 150 + 80 of the filter and 100 of the fan section, limit 1200.
+        Assert.Equal(670, h.Run("FA_ControlDBLimit", "V"))
+        Assert.Equal(0, h.Run("FA_ControlDBLimit", "T"))
+        Assert.Equal(1200, h.Run("FA_ControlDBLimit", "L"))
+        h.Host.Values("CO.OUT.FAB.fabid") = 102.0
+        h.Host.Values("CO.OUT.code") = "UE005X"
+        Assert.Equal(1, h.Run("FA_ControlDBLimit", "T")) ' 670 over the 650 of UE005
+    End Sub
+
+    <Fact>
+    Public Sub CoilFreezeProbeAndStampCheck()
+        Dim h = Host()
+        Assert.Equal(1, h.Run("FA_ControlFreezeProbe", 2))
+        Assert.Equal(0, h.Run("FA_ControlFreezeProbe", 1))
+        Assert.Equal(0, h.Run("FA_StampErrorBA", 1, "Width"))
+    End Sub
+
+    <Fact>
+    Public Sub SelectionRulesCodesAndReports()
+        Dim h = Host()
+        ' 10000 m³/h over 2 x 2 fans through a 1.2 x 0.9 m opening.
+        Assert.Equal(2500.0, h.Run("FA_CorrectFanDataOPandJS", "OP3", "airflow"))
+        h.Run("FA_CorrectFanDataOPandJS", "OP3", "velocity")
+        Assert.Equal(Math.Round(2500 / 3600 / 1.2 / 0.9, 2), h.Host.GetValue("OP3.OUT.velo"))
+        h.Run("FA_CorrectFanDataOPandJS", "OP3", "size")
+        Assert.Equal("/ERRORE", h.LastArg.Command)
+        Assert.Equal(20.0, h.Run("FA_NmSerr", "CLA3")) ' 1.0 x 2.5 m
+        Assert.Equal(15.0, h.Run("FA_NmSerr", "XYZ")) ' the torque
+        Assert.Equal("RG400", h.Run("FA_VE_F", "F01"))
+        Assert.False(h.Run("FA_VForVRsection"))
+    End Sub
+End Class
