@@ -6,11 +6,12 @@ dotnet build example/SellenixHost.vbproj -nologo -v q
 dotnet build tests/SELLENIX.Tests.vbproj -nologo -v q
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
 export MONO_IOMAP=all
+log=$(mktemp)
 set +e
-timeout 1800 xvfb-run -a mono "$runner" tests/bin/Debug/net48/SELLENIX.Tests.dll -noshadow -parallel none "$@" | tee /tmp/sellenix-tests.log
+timeout 1800 xvfb-run -a mono "$runner" tests/bin/Debug/net48/SELLENIX.Tests.dll -noshadow -parallel none "$@" | tee "$log"
 rc=${PIPESTATUS[0]}
 set -e
-summary=$(grep -E "Total: [0-9]+" /tmp/sellenix-tests.log | tail -n 1)
+summary=$(grep -E "Total: [0-9]+" "$log" | tail -n 1)
 total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$summary")
 errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$summary")
 failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$summary")

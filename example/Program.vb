@@ -21,6 +21,7 @@ Module Program
             Dim sRsBefore As String = RecordsetText(oHost)
             oHost.Changed.Clear()
             oHost.CalcFlags.Clear()
+            Dim iScripts As Integer = oHost.Scripts.Count
             Dim bFound As Boolean
             Dim oResult As Object = oMacro.Execute(aParts(0), oArg, bFound)
             Console.WriteLine("> " & sLine)
@@ -32,6 +33,9 @@ Module Program
             Next
             For Each sFlag As String In oHost.CalcFlags
                 Console.WriteLine("  calc flag: " & sFlag)
+            Next
+            For Each sScript As String In oHost.Scripts.Skip(iScripts)
+                Console.WriteLine("  script:  " & sScript.Replace(vbCrLf, " | "))
             Next
             oHost.ShowErrors()
             Dim sRsAfter As String = RecordsetText(oHost)

@@ -567,4 +567,41 @@ Partial Friend Class CCOMMON
         ' This line is reached on every path except the early returns in VARIAZIONE.
         oArg.Command = "/OK"
     End Function
+
+    ''' <summary>
+    ''' The "DIN mobile" of FA_DatiBatteria: the inner width in mm of the section that holds the
+    ''' coil (SE.OUT.intwidth), which VARIAZIONE compares with the width the coil was selected
+    ''' for (CO.INP.scode). oArg is the command's argument and is not read; the command is left
+    ''' as the caller sets it.
+    ''' </summary>
+    Private Function FA_LarghezzaBB(ByVal oArg As Object) As Integer
+        'DIMENSIONE INTERNA DEL MOBILE (larghezza base batterie)
+        FA_LarghezzaBB = O.ToVal(O.GetValue("SE.OUT.intwidth"))
+    End Function
+
+    ''' <summary>
+    ''' The outer tube diameter of the section's coil, in inches, from its geometry (the tube pitch in
+    ''' mm): 25 gives 3/8", 30 gives 1/2", 40 and 60 give 5/8"; any other geometry gives "".
+    ''' ERC reads the KVT2 coil and ERH the KVT1 coil, as FA_DatiBatteria does. alRecord(0) is
+    ''' reserved, like IN(0) of FA_DatiBatteria.
+    ''' </summary>
+    Private Function FA_DiametroDBM(ByVal alRecord As ArrayList) As String
+        Dim sPrefisso As String = "SE.CO1.OUT."
+        Select Case O.GetValue("SE.OUT.classkz")
+            Case "ERC"
+                sPrefisso = "SE.CO1.OUT.KVT2."
+            Case "ERH"
+                sPrefisso = "SE.CO1.OUT.KVT1."
+        End Select
+        Select Case O.ToStr(O.GetValue(sPrefisso & "geo")).Trim
+            Case "25"
+                FA_DiametroDBM = "3/8"""
+            Case "30"
+                FA_DiametroDBM = "1/2"""
+            Case "40", "60"
+                FA_DiametroDBM = "5/8"""
+            Case Else
+                FA_DiametroDBM = ""
+        End Select
+    End Function
 End Class

@@ -360,7 +360,7 @@ Partial Friend Class CCOMMON
         Dim onside As String
 
         ' The air direction is read before the new RT is added.
-        onside = O.ExecuteString("{M:SEAIRDIR}")
+        onside = O.ExecuteString("{MI:SEAIRDIR}")
         Dim left_right As Integer = 0
 
         If rt = "" Then Return 1

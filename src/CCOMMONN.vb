@@ -196,9 +196,9 @@ Partial Friend Class CCOMMON
             Dim byout As Integer = O.GetValue("CO.INP.byout")
             Dim withBY As Integer = O.GetValue("CO.INP.withby")
             Dim byopst As Integer = O.GetValue("CO.INP.byopst")
-            Dim AirDir As String = O.ExecuteString("{M:SEAIRDIR}")
+            Dim AirDir As String = O.ExecuteString("{MI:SEAIRDIR}")
             Dim matID3 As Integer = O.GetValue("CO.INP.matid3")
-            Dim SEdir As String = O.ExecuteString("{M:SECONDIR}")
+            Dim SEdir As String = O.ExecuteString("{MI:SECONDIR}")
             Dim Rside As Integer = O.GetValue("SE.INP.rside")
             Select Case fabid
                 Case 23
@@ -355,8 +355,8 @@ Partial Friend Class CCOMMON
     ''' shortens the code for large units.
     ''' </summary>
     Private Function CorreggiSiglaERI(ByVal sSisla As String, ByVal LatoAttacchi As String, ByVal dByPassAttivo As Integer, ByVal dAirDirection As Integer) As String
-        Dim iDirEsOrigine As Integer = O.ExecuteString("{M:SEAIRDIR;1}")
-        Dim iDirEsContropart As Integer = O.ExecuteString("{M:SEAIRDIR;2}")
+        Dim iDirEsOrigine As Integer = O.ExecuteString("{MI:SEAIRDIR;1}")
+        Dim iDirEsContropart As Integer = O.ExecuteString("{MI:SEAIRDIR;2}")
         Dim bParLat As Boolean = False
         If iDirEsOrigine = iDirEsContropart Then
             If O.GetValue("CO.CAD.pos1") = "1" Or O.GetValue("CO.CAD.pos1") = "4" Then

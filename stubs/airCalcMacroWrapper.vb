@@ -167,9 +167,13 @@ Namespace airCalcMacroWrapper
         ''' token gives the result itself.
         ''' </summary>
         Public Function ExecuteString(ByVal sText As String) As Object
-            Dim oTokens As MatchCollection = Regex.Matches(sText, "\{([^{}]*)\}")
-            If oTokens.Count = 1 AndAlso oTokens(0).Length = sText.Length Then Return Token(oTokens(0).Groups(1).Value)
-            Return Regex.Replace(sText, "\{([^{}]*)\}", Function(m) ToStr(Token(m.Groups(1).Value)))
+            ' Inner tokens first: {MI:LOOKUP;F;T;ID={KEY}} resolves {KEY}, then the function.
+            Do
+                Dim oTokens As MatchCollection = Regex.Matches(sText, "\{([^{}]*)\}")
+                If oTokens.Count = 0 Then Return sText
+                If oTokens.Count = 1 AndAlso oTokens(0).Length = sText.Length Then Return Token(oTokens(0).Groups(1).Value)
+                sText = Regex.Replace(sText, "\{([^{}]*)\}", Function(m) ToStr(Token(m.Groups(1).Value)))
+            Loop
         End Function
 
         Private Function Token(ByVal sToken As String) As Object
@@ -188,10 +192,18 @@ Namespace airCalcMacroWrapper
         End Function
 
         ''' <summary>
-        ''' A host function, answered from [functions]: the entry NAME;arg1;arg2... with all the
-        ''' arguments, then with fewer, then NAME alone; an unknown function gives "".
+        ''' A host function. LISTTEST (list, field, value: 1 when an item of the list has the value,
+        ''' else 0) and LOOKUP (field, table, condition) read the host's tables; any other is answered
+        ''' from [functions]: the entry NAME;arg1;arg2... with all the arguments, then with fewer,
+        ''' then NAME alone; an unknown function gives "".
         ''' </summary>
         Public Function Execute(ByVal sName As String, ByVal ParamArray aArgs() As Object) As Object
+            Select Case sName.ToUpperInvariant
+                Case "LISTTEST"
+                    If aArgs.Length = 3 Then Return If(ListTest(ToStr(aArgs(0)), ToStr(aArgs(1)), aArgs(2)), 1, 0)
+                Case "LOOKUP"
+                    If aArgs.Length = 3 Then Return Lookup(ToStr(aArgs(0)), ToStr(aArgs(1)), ToStr(aArgs(2)))
+            End Select
             For n As Integer = aArgs.Length To 0 Step -1
                 Dim sKey As String = String.Join(";", {sName}.Concat(aArgs.Take(n).Select(Function(a) ToStr(a))))
                 Dim oVal As Object = Nothing
@@ -315,10 +327,13 @@ Namespace airCalcMacroWrapper
             Return aRows(0)(sField)
         End Function
 
-        ''' <summary>Id (first column) of the first item of a list whose field holds the value; 0 when none.</summary>
+        ''' <summary>Id (first column) of the first item of a list whose field holds the value; 0 when none (or no such list or field).</summary>
         Public Function ListID(ByVal sList As String, ByVal sField As String, ByVal oValue As Object) As Integer
             Dim oTable As DataTable = Nothing
-            If Not Tables.TryGetValue(sList, oTable) Then Return 0
+            sField = sField.Trim
+            If Not Tables.TryGetValue(sList, oTable) OrElse Not oTable.Columns.Contains(sField) Then Return 0
+            ' An id list's member (an Enum) stands for its number.
+            If TypeOf oValue Is [Enum] Then oValue = Convert.ToInt64(oValue)
             For Each oRow As DataRow In oTable.Rows
                 If String.Equals(ToStr(oRow(sField)), ToStr(oValue), StringComparison.OrdinalIgnoreCase) Then Return CInt(oRow(0))
             Next

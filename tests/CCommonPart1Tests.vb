@@ -1,0 +1,199 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' CCOMMON.2-32, CCOMMON.11.VB and CCOMMONN.vb: one test per purpose group, run through
+''' CMain.Execute on data/ccommon1.txt (the host example's data).
+''' </summary>
+Public Class CCommonPart1Tests
+
+    Private Shared Function Host() As HostRun
+        Return New HostRun("ccommon1.txt")
+    End Function
+
+    <Fact>
+    Public Sub CasingPanelsAndProfiles()
+        Dim h = Host()
+        ' DS 1500 x 1700 x 1534, frame GG: profiles 1.37, 1.586 and 1.336 m, each + 0.04.
+        Assert.Equal(8.47, h.Run("FA_DSPANELMQ", 1))
+        Assert.Equal(1.94, h.Run("FA_DSPANELMQ", 2))
+        Assert.Equal(0.0, h.Run("FA_DSPANELMQ", 9))
+    End Sub
+
+    <Fact>
+    Public Sub ComponentPriceWeightAndTime()
+        Dim h = Host()
+        h.Host.Values("CO.OUT.Width") = 1200.0
+        ' 1.6 x 0.195 m at 2 mm and 1.436 x 0.123 m at 1.5 mm of material 1 (7.85 kg/m2/mm, 2.5/kg).
+        Assert.Equal(6.98, h.Run("FA_Batterie", "PESO"))
+        Assert.Equal("17.45", h.Run("FA_Batterie", "PREZZO"))
+        Assert.Equal("7.9", h.Run("FA_GETPRICE", "Cerniera_Alluminio"))
+        Assert.Equal("-1", h.Run("FA_GETPRICE", "NOSUCHPART"))
+        Assert.Equal("/ERRORE", h.LastArg.Command)
+    End Sub
+
+    <Fact>
+    Public Sub CoilData()
+        Dim h = Host()
+        ' CH3 without LCOLL is centred: (1440 - 10 - 1200) / 2.
+        Assert.Equal("115", h.Run("FA_DatiBatteria", "SPFORCINE"))
+        Assert.Equal("2225", h.Run("FA_DatiBatteria", "PREZZO"))
+        Assert.Equal("1/2""", h.Run("FA_DatiBatteria", "DIAMETROTUBI"))
+        ' Width 1440 against the 1300 selected: 10.8 % over 4 rows x 2.
+        Assert.Equal("+1% Max", h.Run("FA_DatiBatteria", "VARIAZIONE"))
+        h.Host.Values("SE.CO1.OUT.geo") = 25.0
+        Assert.Equal("3/8""", h.Run("FA_DatiBatteria", "DIAMETROTUBI"))
+        Assert.Equal("", h.Run("FA_DatiBatteria", "NOSUCHITEM"))
+        Assert.Equal("/OK", h.LastArg.Command)
+    End Sub
+
+    <Fact>
+    Public Sub StandardSizesAndDampers()
+        Dim h = Host()
+        ' 1 m3/s through 300 x 300 is over 10 m/s, so the height goes to 450.
+        Assert.Equal(450.0, CDbl(h.Run("FA_Serranda_S_H", "300", "3600", "1500")))
+        Assert.Equal(610, h.Run("FA_Serranda_S_H", "500"))
+        Assert.Equal(0, h.Run("FA_Serranda_S_H", "0"))
+    End Sub
+
+    <Fact>
+    Public Sub TransportLimitsAndSplitting()
+        Dim h = Host()
+        ' Truck 2700 less 40, the roof 40, 120 and the base frame 100.
+        Assert.Equal(2400, h.Run("FA_MisureMax", "A"))
+        Assert.Equal(13600, h.Run("FA_MisureMax", "L"))
+        Assert.Equal(0, h.Run("FA_MisureMax", "X"))
+        Dim sSplit As String = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
+        Assert.Equal({"Sotto+Ruota; 1500; 1800; 1534; 1450;0; 2400;Rot E1", "Sopra; 1500; 893; 1534; 350;0; 2400;Rot E2"},
+                     sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningsJointsAndDoors()
+        Dim h = Host()
+        ' A key door: one handle, one key handle, two reinforcements, three hinges.
+        Assert.Equal(75.6, h.Run("FA_DOOR", "PREZZO"))
+        Assert.Equal("", h.Run("FA_DOOR", "PESO")) ' no weights given
+        h.Host.Values("SC5.Out.width") = 300.0
+        h.Host.Values("SC5.Out.height") = 280.0
+        h.Host.Values("SC5.inp.lmq") = 1.0
+        Assert.Equal(1, h.Run("FA_checkJS", "5"))
+        h.Host.Values("SC5.Out.width") = 290.0
+        Assert.Equal(0, h.Run("FA_checkJS", "5"))
+    End Sub
+
+    <Fact>
+    Public Sub HeatRecoveryAndFans()
+        Dim h = Host()
+        Assert.Equal("PTO", h.Run("FA_PTCPTO", "S"))
+        h.Host.Values("SE.CO2.OUT.STP1.Power") = 11.0
+        Assert.Equal("PTC", h.Run("FA_PTCPTO", "S"))
+        Assert.Equal("|#23;Recuperator|#111;Hoval|#225;ERI", h.Run("DropDownCPTFabid", "", ""))
+        h.Host.Values("GD.DES.fmode") = 4.0
+        Assert.Equal("|#23;Recuperator|#111;Hoval", h.Run("DropDownCPTFabid", "", ""))
+        ' A plate exchanger of plant 111 with bypass 3: the air direction turns USK into ZSK.
+        For Each kv In {("CO.OUT.classkz", "CPT"), ("CO.OUT.FAB.fabid", "111"), ("CO.INP.withby", "3"), ("CO.INP.byout", "0"),
+                        ("CO.INP.byopst", "0"), ("CO.INP.matid3", "1"), ("SE.INP.rside", "0")}
+            h.Host.Values(kv.Item1) = kv.Item2
+        Next
+        Assert.Equal("G-ZSK-1", h.Run("FA_ReplaceREC", "G-USK-1"))
+        h.Host.Functions("SEAIRDIR") = 2.0
+        Assert.Equal("G-USK-1", h.Run("FA_ReplaceREC", "G-USK-1"))
+    End Sub
+
+    <Fact>
+    Public Sub HumidifierParts()
+        Dim h = Host()
+        Assert.Equal("EL-OC15;Produttore EL-OC;1;0|DV21-1200;Distributore DV;2;0|DS22;Tubo Vapore TPV;8;0|" &
+                     "KS-10;Tubo Condensa EPDM;8;0|RACK-EL-M;Supporto Prod Esterno RACK-EL-M;1;0", h.Run("makeCodeCondair"))
+    End Sub
+
+    <Fact>
+    Public Sub CasingBuildUpAndAcousticClass()
+        Dim h = Host()
+        ' 42 at 1.2 mm, 5 at 0.6 mm, insulation 104.
+        Assert.Equal(506, h.Run("FA_GetIndiceSonoro"))
+        Assert.Equal("PZL10", h.Run("FA_ModelBox", "MODELBOX"))
+        h.Host.Values("GD.CQ.MatID7") = 999.0
+        Assert.Equal(0, h.Run("FA_GetIndiceSonoro"))
+        Assert.Equal("/ERRORE", h.LastArg.Command)
+    End Sub
+
+    <Fact>
+    Public Sub PositionAndRanking()
+        Dim h = Host()
+        ' Sections S, VF, WTK, VR; the active one, SE4, is the second fan section.
+        Assert.Equal(2, h.Run("FA_SECOUNT", "SE", "VF,VR"))
+        h.Host.Functions("GETACTID;SE") = 3.0
+        Assert.Equal(0, h.Run("FA_SECOUNT", "SE", "VF,VR"))
+    End Sub
+
+    <Fact>
+    Public Sub HostEventsAndFileNames()
+        Dim h = Host()
+        Assert.Equal("0001_P-2026-118_AHU-1_PRICE_SUM", h.Run("MakeFileNameEx", "x", "PRS", "16"))
+        Assert.Equal("x", h.Run("MakeFileNameEx", "x", "NOSUCHTYPE", "1"))
+        ' The recirculation unit RT1 gets a microwave; with the MSR on, RT2's moves into the wall.
+        Assert.Equal(1, h.Run("SetMicroCorrect"))
+        h.Host.Values("GD.MSR.active") = 1.0
+        Assert.Equal(1, h.Run("SetMicroCorrect"))
+        Assert.Equal({"ACADD;RT1;501;1;MICRO;", "ACADD;RT1;502;1;MICROW;" & vbCrLf & "ACREMOVE;AC77" & vbCrLf & "ACADD;RT2;502;1;MICROW;"}, h.Host.Scripts)
+        ' A loaded position of casing 1 takes the model box's casing and recalculates everything.
+        h.Host.Values("GD.CT.ID") = 1.0
+        h.Run("AfterPositionLoad")
+        Assert.Equal(3, h.Host.GetValue("GD.CT.ID"))
+        Assert.Equal("Panel 50 mm, rock wool", h.Host.GetValue("GD.CT.classtx"))
+        Assert.Equal({"GD 0", "SE 1", "SE 2", "SE 3", "SE 4", "RT 1", "RT 2"}, h.Host.CalcFlags)
+        Assert.Contains("Setting MoldelBox PZL10", h.Host.Errors.Single)
+    End Sub
+
+    <Fact>
+    Public Sub SelectionDialogKeepsTheChosenLevel()
+        Dim h = Host()
+        Using New FormAnswer(Sub(f) CType(f.Controls.Find("iLevel", True).Single, ComboBox).SelectedIndex = 0)
+            Assert.Equal("", h.Run("B_UVSTICK"))
+        End Using
+        Assert.Equal("iLevel;1", h.Host.GetValue("SE.CAD.xuvstick"))
+        Assert.Equal("1", h.Run("FA_ACC_SPLIT", "UVS", 1, 2))
+        Using New FormAnswer(Nothing)
+            h.Run("B_UVSTICK")
+        End Using
+        Assert.Equal("iLevel;1", h.Host.GetValue("SE.CAD.xuvstick")) ' cancelled: kept
+    End Sub
+
+    <Fact>
+    Public Sub StringAndExpressionHelpers()
+        Dim h = Host()
+        Assert.Equal(True, h.Run("TF", "GD.DES.fmode", ">=2"))
+        Assert.Equal(False, h.Run("TF", "GD.DES.fmode", "<2"))
+        Assert.Equal(False, h.Run("TF", "GD.DES.fmode", "2"))
+        Assert.Equal("b", h.Run("FA_SPLIT", "a-b-c", "-", 2))
+        Assert.Equal("", h.Run("FA_SPLIT", "a-b-c", "-", 4))
+        Assert.Equal("x-2", h.Run("FA_ReplaceTxt", "x-1", "1", "2"))
+    End Sub
+
+    ''' <summary>Answers the next CSelectorEx dialog: sets it up with the action and presses OK, or Cancel when there is none.</summary>
+    Private Class FormAnswer
+        Implements IDisposable
+        Private ReadOnly mTimer As New Timer With {.Interval = 200}
+
+        Public Sub New(ByVal aSetUp As Action(Of Form))
+            AddHandler mTimer.Tick, Sub()
+                                        Dim oForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "CSelectorEx")
+                                        If oForm Is Nothing Then Return
+                                        mTimer.Stop()
+                                        If aSetUp IsNot Nothing Then aSetUp(oForm)
+                                        Dim sButton As String = If(aSetUp Is Nothing, "Cancel", "OK")
+                                        All(oForm).OfType(Of Button).First(Function(b) b.Text = sButton).PerformClick()
+                                    End Sub
+            mTimer.Start()
+        End Sub
+
+        Private Shared Function All(ByVal oParent As Control) As IEnumerable(Of Control)
+            Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(All(c)))
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mTimer.Dispose()
+        End Sub
+    End Class
+End Class
