@@ -110,11 +110,18 @@ Public Class CCommonPart2Tests
     End Sub
 
     <Fact>
-    Public Sub CoilFreezeProbeAndStampCheck()
+    Public Sub CoilFreezeProbeProductionDataAndStampCheck()
         Dim h = Host()
         Assert.Equal(1, h.Run("FA_ControlFreezeProbe", 2))
         Assert.Equal(0, h.Run("FA_ControlFreezeProbe", 1))
-        Assert.Equal(0, h.Run("FA_StampErrorBA", 1, "Width"))
+        ' Coil 17, "30 AC (0,12-0,35-1,5)": water (H2O), tube 0.35 after material 3, fin 0.12, 20 tubes
+        ' in 4 rows, 820 long, distributor 373 of "373x25"; FA_DatiBatteria leaves HCI and HCS "ERROR".
+        Assert.Equal("@F1#17@F2#H2O@F3#30.35@F4#2-_LISCIA@F5#20@F6#4@F7#820@F8#2.4@F9#10@F10#1@F11#4" &
+                     "@F13#0.12@F14#DN40@F15#DN40@F16#1@F18#08BAR@F19#1@F20#373@F21#17@F23#41.25" &
+                     "@F24#H2O-5@F25#ERROR@F26#ERROR", h.Run("FA_Prod_AssiemeBA"))
+        ' Base 1000 - 9 is less than hairpins 65 + coil 820 + nipples 65 + collector 54 (conin 40, fabid 20).
+        Assert.Equal(1, h.Run("FA_StampErrorBA", 1, "Length"))
+        Assert.Equal(0, h.Run("FA_StampErrorBA", 1, "Width")) ' no such rule
     End Sub
 
     <Fact>
