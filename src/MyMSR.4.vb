@@ -209,7 +209,7 @@ Partial Public Class MyMSR
                 ' Finds the first flow-2 section already listed in flow 1. That section is skipped
                 ' below so it is not listed twice. Example: UN1.se "1,2,3" and UN2.se "3,4,5" give
                 ' index 0 skipped, and sections 4 and 5 are added with UN = 2.
-                If (vSe.Contains(flowDoublevSe(i), False)) Then
+                If (vSe.Contains(flowDoublevSe(i))) Then
                     fanSeConrelative = i
                     Exit For
                 End If

@@ -48,10 +48,10 @@ Partial Public Class MyMSR
     Public Sub SavePriceQE(_manualPrice As Boolean)
         If (_manualPrice) Then
             xActivateFields("bManPriceQE") = True
-            O.SetValue("GD.MSR.price", myQE.manualPrice & "1111")
+            O.SetValue("GD.MSR.price") = myQE.manualPrice & "1111"
         Else
             xActivateFields("bManPriceQE") = False
-            O.SetValue("GD.MSR.price", myQE.previsionPrice)
+            O.SetValue("GD.MSR.price") = myQE.previsionPrice
         End If
 
     End Sub

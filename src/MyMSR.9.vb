@@ -456,9 +456,9 @@ Partial Public Class MyMSR
         If (myQE.previewComponent.Contains("QE NOT FOUND") Or myQE.finalPrice = 0) And myQE.manualPrice < 2000 Then
             criticalError = True
             Select Case idLanguage
-                Case traduzioni.Italiano
+                Case LanguageSelection.Italiano
                     criticalErrorString = "Quadro Elettrico troppo grande. Contattare sede per verifica."
-                Case traduzioni.Francese
+                Case LanguageSelection.French
                     criticalErrorString = "Tableau électrique trop grand. Contacter le siège social pour vérification."
                 Case Else
                     criticalErrorString = "Electrical panel too big. Contact headquarters for Check."

@@ -270,10 +270,10 @@ Partial Public Class MyMSR
                 If xActivateFields("bDamperAE") Or xActivateFields("bDamperE") Then
                 Else
                     Select Case SistemaAircalc.idLanguage
-                        Case ARGB.ITA
+                        Case LanguageSelection.Italiano
 
                             criticalErrorString = "Con serranda di ricircolo sono neccessarie le serrande di aria esterna e/o espulsione"
-                        Case ARGB.FRA
+                        Case LanguageSelection.French
 
                             criticalErrorString = "Avec le registre de recirculation il faut sélectionner aussi les registres d’air neuf et d’air rejeté"
 
@@ -374,9 +374,9 @@ Partial Public Class MyMSR
                 Next
 
                 If Not flag Then
-                    If SistemaAircalc.idLanguage = ARGB.ITA Then
+                    If SistemaAircalc.idLanguage = LanguageSelection.Italiano Then
                         ris.Add(x(incj) & " senza risposta")
-                    ElseIf SistemaAircalc.idLanguage = ARGB.FRA Then
+                    ElseIf SistemaAircalc.idLanguage = LanguageSelection.French Then
                         ris.Add(x(incj) & " sans réponse")
                     Else
                         ris.Add(x(incj) & " without answer")
@@ -452,9 +452,9 @@ Partial Public Class MyMSR
         If oneErrorOrWarning Then
             warningAllert = True
             Select Case SistemaAircalc.idLanguage
-                Case ARGB.ITA
+                Case LanguageSelection.Italiano
                     warningString = "Le batterie di scambio termico NON hanno lo stesso accessorio kit valvole selezionato!"
-                Case ARGB.FRA
+                Case LanguageSelection.French
                     warningString = "Une ou plusieurs batteries n’ont pas la même option/accessoire sélectionné (3-voies vanne etc…)"
                 Case Else
                     warningString = "One or more coils do not have the same options/accessories selected (i.e: water valve, etc…)"
@@ -647,3 +647,16 @@ Partial Public Class MyMSR
 
 
 End Class
+
+''' <summary>The language ids of SistemaAircalc.idLanguage that the messages tell apart.</summary>
+Public Enum LanguageSelection
+    Italiano = 0
+    English = 1
+    French = 3
+End Enum
+
+''' <summary>The unit (air flow) of a section, xSection.UN: 1 the first, 2 the second.</summary>
+Public Enum manageUnit
+    One = 1
+    Two = 2
+End Enum

@@ -30,8 +30,15 @@ Partial Public Class formReg
     Friend WithEvents lblElementiInCampo As DrakeUI.Framework.DrakeUILabel
     Friend WithEvents iSwitchEsclEleInCampo As SaaUI.SaaToggle
 
+    ''' <summary>
+    ''' With no comparer given, a Dictionary(Of String, …) compares keys by ordinal and
+    ''' case-sensitively, so "Field" and "field" would be two separate entries.
+    ''' </summary>
     Public Property xActivateFields As Dictionary(Of String, Boolean)
     Public Property MSR As MyMSR
+    ''' <summary>
+    ''' riferimento a componente base AirCalc
+    ''' </summary>
     Public Property O As airCalcMacroWrapper.CAclMkrHelper
     Public Property toRecalculate As Boolean
 

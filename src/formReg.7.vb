@@ -7,7 +7,7 @@ Partial Public Class formReg
     Public Async Sub UploadAllDataAsync()
         ' The code after Await updates controls, so it must resume on the form's thread.
         MSR = Await Task.Run(Function()
-                                 Return New MyMSR(O.GetValue("GD.MSR.key"), O, Me)
+                                 Return New MyMSR(xActivateFields, O)
                              End Function)
         UploadMechanicCO()
         ' The dialog closes here and nothing below runs until every element is calculated.
@@ -137,12 +137,12 @@ Partial Public Class formReg
         ' When this finishes it overwrites uploadAllData, even if it was already set to True
         ' above.
         uploadAllData = Await Task.Run(Function()
-                                           Return MSR.uploadAllParts()
+                                           Return MSR.UploadAllPartsMSR()
                                        End Function)
     End Sub
     Public Async Sub UploadIdraulicsAsync()
         Await Task.Run(Sub()
-                           MSR.uploadAllIdraulics()
+                           MSR.UploadIdraulics()
                        End Sub)
     End Sub
     ' ******************************************************************

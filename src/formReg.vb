@@ -30,42 +30,7 @@ Partial Public Class formReg
     'Richiesto da Progettazione Windows Form
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents btnPreviousConfig As DrakeUIButtonIcon
-    Friend WithEvents btnRecover As DrakeUIButtonIcon
-    Friend WithEvents btnExit As DrakeUIButtonIcon
-    Friend WithEvents lblStateConfig As DrakeUISymbolLabel
-    Friend WithEvents labelDetailsQE As DrakeUISymbolLabel
-    Friend WithEvents labelElementsQE As DrakeUILabel
-    Friend WithEvents btnUploadConfig As DrakeUIButtonIcon
-    Friend WithEvents btnDownloadConfig As DrakeUIButtonIcon
-    Friend WithEvents lineVertical As DrakeWidth_W
-    Friend WithEvents labelWarning As DrakeUISymbolLabel
-    Friend WithEvents labelBrand As DrakeUILabel
-    Friend WithEvents checkBoxSauter As DrakeUIAvatar
-    Friend WithEvents checkBoxCarel As DrakeUIAvatar
-    Friend WithEvents btnSauter As DrakeUIButtonIcon
-    Friend WithEvents btnCarel As DrakeUIButtonIcon
-    Friend WithEvents lineQuestion As DrakeWidth_W
-    Friend WithEvents languageComboBox As MagicUI.MagicControl.MagicComboBox
-    Friend WithEvents languageIcon As DrakeUIButtonIcon
-    Friend WithEvents arrowD As DrakeUIButtonIcon
-    Friend WithEvents arrowU As DrakeUIButtonIcon
-    Friend WithEvents arrowL As DrakeUIButtonIcon
-    Friend WithEvents arrowR As DrakeUIButtonIcon
-    Friend WithEvents ctrlQ As DrakeUIButtonIcon
-    Friend WithEvents ctrlS As DrakeUIButtonIcon
-    Friend WithEvents keyE As DrakeUIButtonIcon
-    Friend WithEvents btnPID As DrakeUIButtonIcon
-    Friend WithEvents lblElementiInCampo As DrakeUILabel
-    Friend WithEvents iSwitchEsclEleInCampo As SaaUI.SaaToggle
-
     Private systemCulture As CultureInfo
-    ''' <summary>
-    ''' With no comparer given, a Dictionary(Of String, …) compares keys by ordinal and
-    ''' case-sensitively, so "Field" and "field" would be two separate entries.
-    ''' </summary>
-    Private Property xActivateFields As Dictionary(Of String, Boolean)
-    Private Property MSR As MyMSR
     Private indiceQ As Integer
     Private treeRefresh As Boolean
     Private arrayError As ArrayList
@@ -88,12 +53,6 @@ Partial Public Class formReg
     ''' order in step with the language arrays.
     ''' </summary>
     Dim translateVector() As String = {"Brand Adjustment", "Forward", "Previous", "Price QE", "Details QE", "QE Manual Price", "Error Handling", "Save", "Exit", "Compare Versions", "Stamp QE", "Recover RG2/RG4 config", "View previous config", "Reset config", "Download config", "Upload Config"}
-
-    ''' <summary>
-    ''' riferimento a componente base AirCalc
-    ''' </summary>
-    Private Property O As airCalcMacroWrapper.CAclMkrHelper
-    Private Property toRecalculate As Boolean
 
 #Region "Language Form 1"
 
