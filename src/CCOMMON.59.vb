@@ -281,7 +281,7 @@ Partial Class CCOMMON
         Dim asideop As Integer = O.GetValue("GD.DES.asideop")
         Dim asidese As Integer = O.GetValue("SE.INP.aside")
         Dim asideDefault As Integer = 0
-        Dim asideAC As Integer = O.ExecuteString("{M:SEAIRDIR}")
+        Dim asideAC As Integer = O.ExecuteString("{MI:SEAIRDIR}")
         Dim asideRT As Integer = 0
         Dim bRtAside As Boolean = False
         Dim bReset As Boolean = False

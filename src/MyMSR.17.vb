@@ -175,7 +175,7 @@ Partial Public Class MyMSR
         ' has no section.
         For Each psection As xSection In UTA
             If psection.UN = mUN Then
-                airflowdirection = O.ExecuteString("{M:SEAIRDIR;" & mUN & ";" & psection.numberSection & "}").ToString.Trim
+                airflowdirection = O.ExecuteString("{MI:SEAIRDIR;" & mUN & ";" & psection.numberSection & "}").ToString.Trim
                 Exit For
             End If
         Next
@@ -187,7 +187,7 @@ Partial Public Class MyMSR
                     Case "PTD", "PTDF", "RT", "RTCF"
                         Dim AirfilterAria1 As String = O.ExecuteString("{MI:COLFIELD;SE" & frsection.numberSection & ".OP;OUT.airtyp;1;OUT.classkz}")
                         Dim AirfilterAria2 As String = O.ExecuteString("{MI:COLFIELD;SE" & frsection.numberSection & ".OP;OUT.airtyp;4;OUT.classkz}")
-                        Dim secondUNdirection As Integer = O.ExecuteString("{M:SEAIRDIR;" & frsection.UN & ";" & frsection.numberSection & "}").ToString.Trim
+                        Dim secondUNdirection As Integer = O.ExecuteString("{MI:SEAIRDIR;" & frsection.UN & ";" & frsection.numberSection & "}").ToString.Trim
                         If (AirfilterAria1 = "F" And AirfilterAria2 = "H") Or (AirfilterAria1 = "H" And AirfilterAria2 = "F") Then airflowdirection = secondUNdirection
                         If (AirfilterAria1 = "I" And AirfilterAria2 = "K") Or (AirfilterAria1 = "K" And AirfilterAria2 = "I") Then airflowdirection = secondUNdirection
                         If airflowdirection = 0 Then

@@ -39,7 +39,7 @@ Partial Public Class MyMSR
             uhXsection.width = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.width")).ToString.Trim
             uhXsection.height = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.height")).ToString.Trim
             ' The second macro argument is the flow number; flow 2 passes 2.
-            uhXsection.direction = (InMaker.ExecuteString("{M:SEAIRDIR;1;" + numbSE.ToString + "}")).ToString.Trim
+            uhXsection.direction = (InMaker.ExecuteString("{MI:SEAIRDIR;1;" + numbSE.ToString + "}")).ToString.Trim
             uhXsection.initialPos = (InMaker.GetValue("SE" + numbSE.ToString + ".CAD.npoint")).ToString.Trim
 
             Dim seCo As String = (InMaker.GetValue("SE" + numbSE.ToString + ".co")).ToString.Trim
@@ -229,7 +229,7 @@ Partial Public Class MyMSR
                 uhXsection.length = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.length")).ToString.Trim
                 uhXsection.width = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.width")).ToString.Trim
                 uhXsection.height = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.height")).ToString.Trim
-                uhXsection.direction = (InMaker.ExecuteString("{M:SEAIRDIR;2;" + numbSE.ToString + "}")).ToString.Trim
+                uhXsection.direction = (InMaker.ExecuteString("{MI:SEAIRDIR;2;" + numbSE.ToString + "}")).ToString.Trim
                 uhXsection.initialPos = (InMaker.GetValue("SE" + numbSE.ToString + ".CAD.npoint")).ToString.Trim
 
 

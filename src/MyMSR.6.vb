@@ -158,7 +158,7 @@ Partial Public Class MyMSR
 
                         Dim heightBox As Integer = 0
 
-                        Dim sideAttacchi As Integer = CInt(O.ExecuteString("{M:SEAIRDIR;" & xs.UN & ";" & xs.numberSection & "}"))
+                        Dim sideAttacchi As Integer = CInt(O.ExecuteString("{MI:SEAIRDIR;" & xs.UN & ";" & xs.numberSection & "}"))
                         Dim SideInput As Integer = CInt(O.GetValue("GD.DES.asideop"))
                         Dim sideComp As Integer = CInt(O.GetValue("SC" & numbScElectricalPanel & ".INP.onside"))
                         Dim SideWrong As Boolean = False

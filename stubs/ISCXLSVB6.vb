@@ -97,7 +97,9 @@ Namespace ISCXLSVB6
             End Get
         End Property
 
+        ''' <summary>A cell's value; a blank cell gives Nothing, as the workbook library's Empty.</summary>
         Private Shared Function ValueOf(ByVal oCell As IXLCell) As Object
+            If oCell.IsEmpty() Then Return Nothing
             Return oCell.Value
         End Function
 

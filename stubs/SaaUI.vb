@@ -24,6 +24,9 @@ Namespace SaaUI
     ''' <summary>A frame drawn in Color around its area.</summary>
     Public Class SaaGlowing
         Inherits Control
+        Public Sub New()
+            SetStyle(ControlStyles.SupportsTransparentBackColor Or ControlStyles.OptimizedDoubleBuffer, True)
+        End Sub
         Public Property Color As Color = Color.Red
         Public Property ForceTransparence As Boolean
         Public Property GrowingSpeed As Integer
