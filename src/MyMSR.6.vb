@@ -48,10 +48,10 @@ Partial Public Class MyMSR
     Public Sub SavePriceQE(_manualPrice As Boolean)
         If (_manualPrice) Then
             xActivateFields("bManPriceQE") = True
-            O.SetValue("GD.MSR.price", myQE.manualPrice & "1111")
+            O.SetValue("GD.MSR.price") = myQE.manualPrice & "1111"
         Else
             xActivateFields("bManPriceQE") = False
-            O.SetValue("GD.MSR.price", myQE.previsionPrice)
+            O.SetValue("GD.MSR.price") = myQE.previsionPrice
         End If
 
     End Sub
@@ -158,7 +158,7 @@ Partial Public Class MyMSR
 
                         Dim heightBox As Integer = 0
 
-                        Dim sideAttacchi As Integer = CInt(O.ExecuteString("{M:SEAIRDIR;" & xs.UN & ";" & xs.numberSection & "}"))
+                        Dim sideAttacchi As Integer = CInt(O.ExecuteString("{MI:SEAIRDIR;" & xs.UN & ";" & xs.numberSection & "}"))
                         Dim SideInput As Integer = CInt(O.GetValue("GD.DES.asideop"))
                         Dim sideComp As Integer = CInt(O.GetValue("SC" & numbScElectricalPanel & ".INP.onside"))
                         Dim SideWrong As Boolean = False

@@ -67,7 +67,7 @@ Namespace ISCXLSVB6
 
         Public Property Cell(ByVal sAddress As String) As Object
             Get
-                Return mSheet.Cell(sAddress).Value
+                Return ValueOf(mSheet.Cell(sAddress))
             End Get
             Set(ByVal value As Object)
                 For Each oCell As IXLCell In mSheet.Range(sAddress).Cells(False)
@@ -78,7 +78,7 @@ Namespace ISCXLSVB6
 
         Public Property CellIndex(ByVal iRow As Integer, ByVal iCol As Integer) As Object
             Get
-                Return mSheet.Cell(iRow, iCol).Value
+                Return ValueOf(mSheet.Cell(iRow, iCol))
             End Get
             Set(ByVal value As Object)
                 Store(mSheet.Cell(iRow, iCol), value)
@@ -92,6 +92,12 @@ Namespace ISCXLSVB6
                 Return If(oRow Is Nothing, 0, oRow.RowNumber)
             End Get
         End Property
+
+        ''' <summary>A cell's value; a blank cell gives Nothing, as the workbook library's Empty.</summary>
+        Private Shared Function ValueOf(ByVal oCell As IXLCell) As Object
+            If oCell.IsEmpty() Then Return Nothing
+            Return oCell.Value
+        End Function
 
         Private Shared Sub Store(ByVal oCell As IXLCell, ByVal value As Object)
             Dim d As Double
