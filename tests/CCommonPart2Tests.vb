@@ -79,6 +79,9 @@ Public Class CCommonPart2Tests
         Assert.Equal("OK", h.Run("WIZ00E_FieldValidate", "un1.us.name", 500))
         Assert.Equal("OK", h.Run("WIZ00_FormAfterSave"))
         Assert.Equal(160, h.Host.GetValue("GD.SER.RsL"))
+        Assert.True(h.Run("CorrectVersionRG")) ' MSR key RG 0.0 of id 4
+        Assert.Equal("RG 0.1", h.Host.GetValue("GD.MSR.key"))
+        Assert.Equal(5, h.Host.GetValue("GD.MSR.id"))
     End Sub
 
     <Fact>
@@ -89,6 +92,9 @@ Public Class CCommonPart2Tests
         ' Air direction 1 puts them on the right and the joint's 130 on the left: 2480.
         h.Host.Functions("SEAIRDIR;1;2") = 1.0
         Assert.True(h.Run("FA_IngombroTotLaterale"))
+        Assert.Equal("TR_L#13600@TR_P#2450@TR_H#2700", h.Run("FA_MaxDimMezzoTrasporto")) ' a truck's
+        h.Host.Table("GD.AC").Rows.Add(2.0, "CONTAINER")
+        Assert.Equal("TR_L#12000@TR_P#2290@TR_H#2570", h.Run("FA_MaxDimMezzoTrasporto")) ' a container's
     End Sub
 
     <Fact>
@@ -110,7 +116,7 @@ Public Class CCommonPart2Tests
     End Sub
 
     <Fact>
-    Public Sub CoilFreezeProbeProductionDataAndStampCheck()
+    Public Sub CoilFreezeProbeProductionDataGasketAndStampCheck()
         Dim h = Host()
         Assert.Equal(1, h.Run("FA_ControlFreezeProbe", 2))
         Assert.Equal(0, h.Run("FA_ControlFreezeProbe", 1))
@@ -122,6 +128,8 @@ Public Class CCommonPart2Tests
         ' Base 1000 - 9 is less than hairpins 65 + coil 820 + nipples 65 + collector 54 (conin 40, fabid 20).
         Assert.Equal(1, h.Run("FA_StampErrorBA", 1, "Length"))
         Assert.Equal(0, h.Run("FA_StampErrorBA", 1, "Width")) ' no such rule
+        ' Gaskets of a steam coil (CH1) in a section 800 high, 1000 wide and 1500 long inside.
+        Assert.Equal(CInt((12 * 800 + 4 * 1000 + 16 * 1500 + 1507.2) / 1000), h.Run("FA_GuarnizioneHT"))
     End Sub
 
     <Fact>
@@ -137,6 +145,18 @@ Public Class CCommonPart2Tests
         Assert.Equal(15.0, h.Run("FA_NmSerr", "XYZ")) ' the torque
         Assert.Equal("RG400", h.Run("FA_VE_F", "F01"))
         Assert.False(h.Run("FA_VForVRsection"))
+        ' The electrical panel, 600 wide and centred in the 2000 long section (673 to 1327), meets
+        ' RT1 (800 to 1300), whose top, 900 + 200, is above the 1000 - 50 free over the panel.
+        Assert.Equal(2, h.Run("FA_ControlPosQE", "side"))
+        Assert.True(h.Run("FA_ControlPosQE", "test"))
+        Assert.False(h.Run("FA_ExistQE"))
+        h.Host.Values("SC12.OUT.classkz") = "ELP"
+        Assert.True(h.Run("FA_ExistQE"))
+        Assert.Equal("ANGV2", h.Run("FA_ANGOLARE", "PVCV", 50, "G"))
+        Assert.Equal(85, h.Run("NumbAssForMSR")) ' accessory 160: 160 mod 75 + 75, a free id
+        Assert.Equal("Fast", h.Run("FA_UserCompany")) ' user 7 of level 8
+        Assert.False(h.Run("IsInternalUser"))
+        Assert.True(h.Run("db2reg"))
     End Sub
 
     <Fact>
