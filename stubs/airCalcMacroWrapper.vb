@@ -137,11 +137,14 @@ Namespace airCalcMacroWrapper
 #End Region
 
 #Region " values "
-        ''' <summary>A value of the store; an unknown key gives an empty string.</summary>
+        ''' <summary>
+        ''' A value of the store (the key without surrounding blanks); an unknown key, such as a
+        ''' field of a unit or section that doesn't exist, gives "?", as the callers test for.
+        ''' </summary>
         Public Function GetValue(ByVal sKey As String) As Object
             Dim oVal As Object = Nothing
-            If Values.TryGetValue(sKey, oVal) Then Return oVal
-            Return ""
+            If Values.TryGetValue(sKey.Trim, oVal) Then Return oVal
+            Return "?"
         End Function
 
         ''' <summary>The value as the host shows it, as text.</summary>
