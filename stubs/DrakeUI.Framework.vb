@@ -71,13 +71,16 @@ Namespace DrakeUI.Framework
         Blue
     End Enum
 
-    ''' <summary>A flat button; FillColor is its back colour.</summary>
+    ''' <summary>A flat button; FillColor is its back colour. Its Click, also from PerformClick, carries MouseEventArgs.</summary>
     Public Class DrakeUIButtonIcon
         Inherits Button
         Public Sub New()
             FlatStyle = FlatStyle.Flat
             FlatAppearance.BorderSize = 0
             TextImageRelation = TextImageRelation.ImageBeforeText
+        End Sub
+        Protected Overrides Sub OnClick(e As EventArgs)
+            MyBase.OnClick(If(TypeOf e Is MouseEventArgs, e, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
         End Sub
         Public Property FillColor As Color
             Get

@@ -169,7 +169,10 @@ Namespace airCalcMacroWrapper
         Public Function ExecuteString(ByVal sText As String) As Object
             Dim oTokens As MatchCollection = Regex.Matches(sText, "\{([^{}]*)\}")
             If oTokens.Count = 1 AndAlso oTokens(0).Length = sText.Length Then Return Token(oTokens(0).Groups(1).Value)
-            Return Regex.Replace(sText, "\{([^{}]*)\}", Function(m) ToStr(Token(m.Groups(1).Value)))
+            Dim sDone As String = Regex.Replace(sText, "\{([^{}]*)\}", Function(m) ToStr(Token(m.Groups(1).Value)))
+            ' A token that held tokens runs once those inside it are replaced.
+            If sDone <> sText AndAlso Regex.IsMatch(sDone, "\{([^{}]*)\}") Then Return ExecuteString(sDone)
+            Return sDone
         End Function
 
         Private Function Token(ByVal sToken As String) As Object
@@ -197,6 +200,10 @@ Namespace airCalcMacroWrapper
                 Dim oVal As Object = Nothing
                 If Functions.TryGetValue(sKey, oVal) Then Return oVal
             Next
+            ' LOOKUP;field;table;where with no answer given reads the table of that name.
+            If String.Equals(sName, "LOOKUP", StringComparison.OrdinalIgnoreCase) AndAlso aArgs.Length = 3 AndAlso Tables.ContainsKey(ToStr(aArgs(1))) Then
+                Return Lookup(ToStr(aArgs(0)), ToStr(aArgs(1)), ToStr(aArgs(2)).Replace(""""c, "'"c))
+            End If
             Return ""
         End Function
 
