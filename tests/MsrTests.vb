@@ -32,7 +32,7 @@ Public Class MsrTests
         Assert.Equal("/OK", h.LastArg.Command)
         Assert.Equal("Tipo di fornitura", sQuestion)
         Assert.Equal({"Quadro con regolazione", "Quadro solo potenza"}, aAnswers)
-        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno"}, aTree)
+        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno", "Materiale del quadro elettrico=Termoplastico, porta trasparente"}, aTree)
         Assert.Equal(2, iProtocol)
         h.Host.Values("GD.MSR.active") = 0.0
         Assert.Equal(False, h.Run("MSROPEN"))
