@@ -66,4 +66,18 @@ Public Class MsrTests
         Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.valid")))
         Assert.Contains("GD", h.Host.CalcFlags)
     End Sub
+
+    <Fact>
+    Public Sub ForwardAndPreviousWalkTheActiveQuestions()
+        Dim aSeen As New List(Of String)
+        OpenMsr(
+            Sub(oForm)
+                For Each sButton As String In {"btnForward", "btnForward", "btnPrevious"}
+                    Find(Of Button)(oForm, sButton).PerformClick()
+                    aSeen.Add(Find(Of Label)(oForm, "labelQ").Text & "=" & Find(Of RadioButton)(oForm, "RadioBtn2").Checked)
+                Next
+                Find(Of Button)(oForm, "btnExit").PerformClick()
+            End Sub)
+        Assert.Equal({"Protocollo di comunicazione=True", "Controllo qualità aria=False", "Protocollo di comunicazione=True"}, aSeen)
+    End Sub
 End Class
