@@ -80,4 +80,21 @@ Public Class MsrTests
             End Sub)
         Assert.Equal({"Protocollo di comunicazione=True", "Controllo qualità aria=False", "Protocollo di comunicazione=True"}, aSeen)
     End Sub
+
+    <Fact>
+    Public Sub LanguageChoiceTranslatesTheDialog()
+        Dim aSeen As New List(Of String)
+        Dim h As HostRun = OpenMsr(
+            Sub(oForm)
+                Dim oList As ComboBox = Find(Of Control)(oForm, "languageComboBox").Controls.OfType(Of ComboBox).First
+                For Each sLanguage As String In {"English", "French", "Italian"}
+                    oList.SelectedItem = sLanguage
+                    aSeen.Add(Find(Of Label)(oForm, "labelQ").Text & "|" & Find(Of TreeView)(oForm, "treeV").Nodes(0).Nodes(0).Text & "|" & Find(Of Button)(oForm, "btnExit").Text)
+                Next
+                Find(Of Button)(oForm, "btnSave").PerformClick()
+                Find(Of Button)(oForm, "btnExit").PerformClick()
+            End Sub)
+        Assert.Equal({"Type of supply|Panel with control|Exit", "Type de fourniture|Tableau avec régulation|Sortir", "Tipo di fornitura|Quadro con regolazione|Esci"}, aSeen)
+        Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.id")))
+    End Sub
 End Class
