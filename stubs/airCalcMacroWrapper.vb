@@ -205,7 +205,8 @@ Namespace airCalcMacroWrapper
                 Case "LISTTEST"
                     If aArgs.Length = 3 Then Return If(ListTest(ToStr(aArgs(0)), ToStr(aArgs(1)), aArgs(2)), 1, 0)
                 Case "LOOKUP"
-                    If aArgs.Length = 3 Then Return Lookup(ToStr(aArgs(0)), ToStr(aArgs(1)), ToStr(aArgs(2)))
+                    ' A condition may quote its texts with " as well as with '.
+                    If aArgs.Length = 3 Then Return Lookup(ToStr(aArgs(0)), ToStr(aArgs(1)), ToStr(aArgs(2)).Replace(""""c, "'"c))
             End Select
             For n As Integer = aArgs.Length To 0 Step -1
                 Dim sKey As String = String.Join(";", {sName}.Concat(aArgs.Take(n).Select(Function(a) ToStr(a))))
