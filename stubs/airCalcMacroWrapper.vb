@@ -138,12 +138,18 @@ Namespace airCalcMacroWrapper
 
 #Region " values "
         ''' <summary>
-        ''' A value of the store (the key without surrounding blanks); an unknown key, such as a
-        ''' field of a unit or section that doesn't exist, gives "?", as the callers test for.
+        ''' A value of the store (the key without surrounding blanks). A key it lacks reads "" when
+        ''' other fields of its object are there, else "?", the host's answer for a field of a unit,
+        ''' section or accessory that doesn't exist, as the callers test for.
         ''' </summary>
         Public Function GetValue(ByVal sKey As String) As Object
             Dim oVal As Object = Nothing
-            If Values.TryGetValue(sKey.Trim, oVal) Then Return oVal
+            sKey = sKey.Trim
+            If Values.TryGetValue(sKey, oVal) Then Return oVal
+            ' A field that the store lacks is empty when its object (the key up to its last dot) has
+            ' other fields, else the object doesn't exist.
+            Dim iDot As Integer = sKey.LastIndexOf("."c)
+            If iDot > 0 AndAlso Values.Keys.Any(Function(k) k.StartsWith(sKey.Substring(0, iDot + 1), StringComparison.OrdinalIgnoreCase)) Then Return ""
             Return "?"
         End Function
 
