@@ -4,8 +4,9 @@ Imports System.Windows.Forms
 Public Class MsrTests
 
     ''' <summary>Runs MSROPEN on msr.txt and, once the dialog has loaded, hands it to the user's part.</summary>
-    Private Shared Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg)) As HostRun
+    Private Shared Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg), Optional ByVal oHost As Action(Of HostRun) = Nothing) As HostRun
         Dim h As New HostRun("msr.txt")
+        If oHost IsNot Nothing Then oHost(h)
         ' The dialog reads its files at the paths the code names, from the repo root.
         Environment.CurrentDirectory = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
         Dim iTicks As Integer = 0
@@ -31,6 +32,39 @@ Public Class MsrTests
         Return CType(oForm.Controls.Find(sName, True)(0), T)
     End Function
 
+    ''' <summary>Raises a control's own event as a key press, click or focus loss does (OnKeyDown, OnClick, OnLeave).</summary>
+    Private Shared Sub Raise(ByVal oControl As Control, ByVal sOn As String, ByVal e As EventArgs)
+        oControl.GetType.GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType}, Nothing).Invoke(oControl, {e})
+    End Sub
+
+    Private Shared Sub Key(ByVal oForm As Form, ByVal ParamArray aKeys() As Keys)
+        For Each k As Keys In aKeys
+            Raise(oForm, "OnKeyDown", New KeyEventArgs(k))
+        Next
+    End Sub
+
+    ''' <summary>Clicks a button of the next message box ("Yes", "No") once it shows.</summary>
+    Private Shared Function AnswerMessageBox(ByVal sButton As String) As Timer
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick,
+            Sub()
+                For Each oBox As Form In Application.OpenForms
+                    Dim oButton As Button = oBox.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = sButton)
+                    If oBox.GetType.Name.Contains("MessageBox") AndAlso oButton IsNot Nothing Then
+                        oTimer.Stop()
+                        oButton.PerformClick()
+                        Return
+                    End If
+                Next
+            End Sub
+        oTimer.Start()
+        Return oTimer
+    End Function
+
+    Private Shared Function TreeText(ByVal oForm As Form) As String()
+        Return Find(Of TreeView)(oForm, "treeV").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text & If(n.Nodes.Count > 0, "=" & n.Nodes(0).Text, "")).ToArray
+    End Function
+
     <Fact>
     Public Sub MsrOpenShowsTheQuestionsAndThePreviousSelection()
         Dim sQuestion As String = Nothing, aAnswers() As String = Nothing, aTree() As String = Nothing, iProtocol As Integer = -1
@@ -45,7 +79,7 @@ Public Class MsrTests
         Assert.Equal("/OK", h.LastArg.Command)
         Assert.Equal("Tipo di fornitura", sQuestion)
         Assert.Equal({"Quadro con regolazione", "Quadro solo potenza"}, aAnswers)
-        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno", "Materiale del quadro elettrico=Termoplastico, porta trasparente"}, aTree)
+        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno", "Materiale del quadro elettrico=Termoplastico, porta trasparente", "Regolazione ventilatori=Velocità fissa"}, aTree)
         Assert.Equal(2, iProtocol)
         Assert.Empty(h.Host.CalcFlags)
         h.Host.Values("GD.MSR.active") = 0.0
@@ -96,5 +130,112 @@ Public Class MsrTests
             End Sub)
         Assert.Equal({"Type of supply|Panel with control|Exit", "Type de fourniture|Tableau avec régulation|Sortir", "Tipo di fornitura|Quadro con regolazione|Esci"}, aSeen)
         Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.id")))
+    End Sub
+
+    Private Shared Function Shown(ByVal oForm As Form) As String
+        Dim oAnswer As RadioButton = Find(Of Control)(oForm, "backPanel").Controls.OfType(Of RadioButton).FirstOrDefault(Function(r) r.Checked)
+        Return Find(Of Label)(oForm, "labelQ").Text & "=" & If(oAnswer Is Nothing, "", oAnswer.Text)
+    End Function
+
+    <Fact>
+    Public Sub AnsweringShowsTheErrorsTheTreeColoursAndTheQePrice()
+        Dim aSeen As New List(Of String)
+        Dim oColour As System.Drawing.Color
+        OpenMsr(
+            Sub(oForm)
+                Dim oError As Control = Find(Of Control)(oForm, "labelError0")
+                aSeen.Add(Find(Of Control)(oForm, "lblQePrice").Text)
+                ' Right to the fan control, then Down twice from fixed speed to air quality, which needs a quality sensor.
+                Key(oForm, Keys.Right, Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down)
+                aSeen.Add(Shown(oForm) & "|" & oError.Visible & "|" & oError.Text & "|" & Find(Of Control)(oForm, "lblStateConfig").Text & "|" & Find(Of Control)(oForm, "lblQePrice").Text)
+                Key(oForm, Keys.Left)
+                oColour = Find(Of TreeView)(oForm, "treeV").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Regolazione ventilatori").ForeColor
+                ' E leads to the question of the first error; Up picks constant airflow, which clears it.
+                Key(oForm, Keys.E, Keys.Up)
+                aSeen.Add(Shown(oForm) & "|" & oError.Visible)
+                Using AnswerMessageBox("No")
+                    Find(Of Button)(oForm, "btnExit").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"0",
+                      "Regolazione ventilatori=Qualità aria|True|Regola: Con la regolazione qualità aria scegliere una sonda CO2 o VOC|Config Con Errori|230",
+                      "Regolazione ventilatori=Portata costante|False"}, aSeen)
+        Assert.Equal(System.Drawing.Color.Red, oColour)
+    End Sub
+
+    <Fact>
+    Public Sub BrandButtonsSwitchBetweenCarelAndSauter()
+        Dim aSeen As New List(Of String)
+        Dim h As HostRun = OpenMsr(
+            Sub(oForm)
+                Dim oShow = Function() Find(Of Control)(oForm, "btnCarel").Tag & "/" & Find(Of Control)(oForm, "btnSauter").Tag & " " & Find(Of DrakeUI.Framework.DrakeUIAvatar)(oForm, "checkBoxCarel").Symbol & "/" & Find(Of DrakeUI.Framework.DrakeUIAvatar)(oForm, "checkBoxSauter").Symbol & " " & Find(Of TreeView)(oForm, "treeV").Nodes.Count
+                Find(Of Button)(oForm, "btnSauter").PerformClick()
+                aSeen.Add(oShow())
+                Key(oForm, Keys.Control Or Keys.S)
+                aSeen.Add(CStr(oForm.O.GetValue("GD.MSR.cfg")))
+                ' The Carel avatar switches back: the protocol question returns.
+                Raise(Find(Of Control)(oForm, "checkBoxCarel"), "OnClick", EventArgs.Empty)
+                aSeen.Add(oShow())
+                Using AnswerMessageBox("No")
+                    Find(Of Button)(oForm, "btnExit").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"OFF/ON 86/90 4", "0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|FIX§6|0|TERM|STD", "ON/OFF 90/86 5"}, aSeen)
+        Assert.Equal("0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|FIX§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
+    End Sub
+
+    <Fact>
+    Public Sub ExitAsksToSaveAChangedSelection()
+        For Each sAnswer As String In {"No", "Yes"}
+            Dim h As HostRun = OpenMsr(
+                Sub(oForm)
+                    Find(Of RadioButton)(oForm, "radioBtn1").PerformClick()
+                    Using AnswerMessageBox(sAnswer)
+                        Find(Of Button)(oForm, "btnExit").PerformClick()
+                    End Using
+                End Sub)
+            Dim bSaved As Boolean = sAnswer = "Yes"
+            Assert.Equal(If(bSaved, "0|1|SUP|POW§4|0|MAT|PLT", "0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|TERM|STD"), h.Host.GetValue("GD.MSR.cfg"))
+            Assert.Equal(bSaved, h.Host.CalcFlags.Contains("GD"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub QePricePanelAndManualPrice()
+        Dim aSeen As New List(Of String)
+        Dim h As HostRun = OpenMsr(
+            Sub(oForm)
+                Dim oSwitch As Control = Find(Of Control)(oForm, "iSwitchManPrice"), oBox As Control = Find(Of Control)(oForm, "txtBoxManPrice"), oPrice As Control = Find(Of Control)(oForm, "lblQePrice")
+                Find(Of Button)(oForm, "btnQePrice").PerformClick()
+                aSeen.Add(oPrice.Visible & " " & oPrice.Text & " " & oSwitch.Visible & " " & oBox.Visible)
+                Raise(oSwitch, "OnClick", EventArgs.Empty)
+                oBox.Text = "1500"
+                Raise(oBox, "OnLeave", EventArgs.Empty)
+                aSeen.Add(oBox.Visible & " " & CStr(oForm.O.GetValue("GD.MSR.price")))
+                Raise(oSwitch, "OnClick", EventArgs.Empty)
+                aSeen.Add(oBox.Visible & " " & CStr(oForm.O.GetValue("GD.MSR.price")))
+                Raise(oSwitch, "OnClick", EventArgs.Empty)
+                Using AnswerMessageBox("No")
+                    Find(Of Button)(oForm, "btnExit").PerformClick()
+                End Using
+            End Sub)
+        Assert.Equal({"True 230 True False", "True 15001111", "False 230"}, aSeen)
+        Assert.Equal("15001111", CStr(h.Host.GetValue("GD.MSR.price")))
+    End Sub
+
+    <Fact>
+    Public Sub UserLevelZeroExcludesFieldElements()
+        Dim bShown As Boolean
+        Dim h As HostRun = OpenMsr(
+            Sub(oForm)
+                Dim oSwitch As Control = Find(Of Control)(oForm, "iSwitchEsclEleInCampo")
+                bShown = oSwitch.Visible
+                Raise(oSwitch, "OnClick", EventArgs.Empty)
+                Find(Of Button)(oForm, "btnSave").PerformClick()
+                Find(Of Button)(oForm, "btnExit").PerformClick()
+            End Sub,
+            Sub(oHost) oHost.Host.Values("HDR.SLC.slcid") = 10000.0)
+        Assert.True(bShown)
+        Assert.Equal("1", h.Host.GetValue("GD.MSR.FAB.namea"))
     End Sub
 End Class
