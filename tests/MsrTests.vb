@@ -88,13 +88,21 @@ Public Class MsrTests
 
     <Fact>
     Public Sub SaveWritesTheAnswersBackToTheHost()
+        Dim sStatus As String = Nothing
         Dim h As HostRun = OpenMsr(
             Sub(oForm)
                 Find(Of RadioButton)(oForm, "radioBtn1").PerformClick()
+                sStatus = Find(Of Control)(oForm, "lblStateConfig").Text
                 Find(Of Button)(oForm, "btnSave").PerformClick()
+                sStatus &= "|" & Find(Of Control)(oForm, "lblStateConfig").Text & "|" & Find(Of Control)(oForm, "btnSave").Visible
                 Find(Of Button)(oForm, "btnExit").PerformClick()
             End Sub)
+        Assert.Equal("Config non salvata|Config Salvata|False", sStatus)
         Assert.Equal("0|1|SUP|POW§4|0|MAT|PLT", h.Host.GetValue("GD.MSR.cfg"))
+        Assert.Equal("RG 0.2", h.Host.GetValue("GD.MSR.key"))
+        Assert.Equal("CFT~CH1~CFANF~CMOT~", h.Host.GetValue("GD.MSR.schema"))
+        Assert.Contains("§Id0opz-1|3|GD|O|1|0||Quadro solo potenza|§", CStr(h.Host.GetValue("GD.MSR.opts")))
+        Assert.Contains("§5|SE3|1|1|CanalineDiPotenza|CanalineDiPotenza||1|", CStr(h.Host.GetValue("GD.MSR.parts")))
         Assert.Equal("0§4~SUP|MAT", h.Host.GetValue("GD.MSR.msgs"))
         Assert.Equal(2, CInt(h.Host.GetValue("GD.MSR.calc")))
         Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.valid")))
@@ -110,9 +118,20 @@ Public Class MsrTests
                     Find(Of Button)(oForm, sButton).PerformClick()
                     aSeen.Add(Find(Of Label)(oForm, "labelQ").Text & "=" & Find(Of RadioButton)(oForm, "RadioBtn2").Checked)
                 Next
+                Key(oForm, Keys.Right)
+                aSeen.Add(Shown(oForm))
+                Key(oForm, Keys.Left)
+                aSeen.Add(Shown(oForm))
+                ' A click on a question of the tree shows that question.
+                Dim oTree As TreeView = Find(Of TreeView)(oForm, "treeV")
+                Dim oNode As TreeNode = oTree.Nodes(3)
+                Cursor.Position = oTree.PointToScreen(New System.Drawing.Point(oNode.Bounds.X + 5, oNode.Bounds.Y + oNode.Bounds.Height \ 2))
+                Raise(oTree, "OnClick", EventArgs.Empty)
+                aSeen.Add(Shown(oForm))
                 Find(Of Button)(oForm, "btnExit").PerformClick()
             End Sub)
-        Assert.Equal({"Protocollo di comunicazione=True", "Controllo qualità aria=False", "Protocollo di comunicazione=True"}, aSeen)
+        Assert.Equal({"Protocollo di comunicazione=True", "Controllo qualità aria=False", "Protocollo di comunicazione=True",
+                      "Controllo qualità aria=Nessuno", "Protocollo di comunicazione=BACnet IP", "Materiale del quadro elettrico=Termoplastico, porta trasparente"}, aSeen)
     End Sub
 
     <Fact>
