@@ -61,8 +61,10 @@ Public Class MsrTests
         Return oTimer
     End Function
 
-    Private Shared Function TreeText(ByVal oForm As Form) As String()
-        Return Find(Of TreeView)(oForm, "treeV").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text & If(n.Nodes.Count > 0, "=" & n.Nodes(0).Text, "")).ToArray
+    ''' <summary>The question shown and its checked answer.</summary>
+    Private Shared Function Shown(ByVal oForm As Form) As String
+        Dim oAnswer As RadioButton = Find(Of Control)(oForm, "backPanel").Controls.OfType(Of RadioButton).FirstOrDefault(Function(r) r.Checked)
+        Return Find(Of Label)(oForm, "labelQ").Text & "=" & If(oAnswer Is Nothing, "", oAnswer.Text)
     End Function
 
     <Fact>
@@ -151,11 +153,6 @@ Public Class MsrTests
         Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.id")))
     End Sub
 
-    Private Shared Function Shown(ByVal oForm As Form) As String
-        Dim oAnswer As RadioButton = Find(Of Control)(oForm, "backPanel").Controls.OfType(Of RadioButton).FirstOrDefault(Function(r) r.Checked)
-        Return Find(Of Label)(oForm, "labelQ").Text & "=" & If(oAnswer Is Nothing, "", oAnswer.Text)
-    End Function
-
     <Fact>
     Public Sub AnsweringShowsTheErrorsTheTreeColoursAndTheQePrice()
         Dim aSeen As New List(Of String)
@@ -164,9 +161,12 @@ Public Class MsrTests
             Sub(oForm)
                 Dim oError As Control = Find(Of Control)(oForm, "labelError0")
                 aSeen.Add(Find(Of Control)(oForm, "lblQePrice").Text)
-                ' Right to the fan control, then Down twice from fixed speed to air quality, which needs a quality sensor.
-                Key(oForm, Keys.Right, Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down)
-                aSeen.Add(Shown(oForm) & "|" & oError.Visible & "|" & oError.Text & "|" & Find(Of Control)(oForm, "lblStateConfig").Text & "|" & Find(Of Control)(oForm, "lblQePrice").Text)
+                ' Right to the panel material, Down to the metal blind door: a dearer panel.
+                Key(oForm, Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down, Keys.Down)
+                aSeen.Add(Shown(oForm) & "|" & Find(Of Control)(oForm, "lblQePrice").Text)
+                ' Right to the fan control, Down from fixed speed to air quality, which needs a quality sensor.
+                Key(oForm, Keys.Right, Keys.Down, Keys.Down)
+                aSeen.Add(Shown(oForm) & "|" & oError.Visible & "|" & oError.Text & "|" & Find(Of Control)(oForm, "lblStateConfig").Text)
                 Key(oForm, Keys.Left)
                 oColour = Find(Of TreeView)(oForm, "treeV").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Regolazione ventilatori").ForeColor
                 ' E leads to the question of the first error; Up picks constant airflow, which clears it.
@@ -176,8 +176,8 @@ Public Class MsrTests
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
-        Assert.Equal({"0",
-                      "Regolazione ventilatori=Qualità aria|True|Regola: Con la regolazione qualità aria scegliere una sonda CO2 o VOC|Config Con Errori|230",
+        Assert.Equal({"0", "Materiale del quadro elettrico=Metallo, porta cieca|437",
+                      "Regolazione ventilatori=Qualità aria|True|Regola: Con la regolazione qualità aria scegliere una sonda CO2 o VOC|Config Con Errori",
                       "Regolazione ventilatori=Portata costante|False"}, aSeen)
         Assert.Equal(System.Drawing.Color.Red, oColour)
     End Sub
@@ -191,7 +191,6 @@ Public Class MsrTests
                 Find(Of Button)(oForm, "btnSauter").PerformClick()
                 aSeen.Add(oShow())
                 Key(oForm, Keys.Control Or Keys.S)
-                aSeen.Add(CStr(oForm.O.GetValue("GD.MSR.cfg")))
                 ' The Carel avatar switches back: the protocol question returns.
                 Raise(Find(Of Control)(oForm, "checkBoxCarel"), "OnClick", EventArgs.Empty)
                 aSeen.Add(oShow())
@@ -199,7 +198,7 @@ Public Class MsrTests
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
-        Assert.Equal({"OFF/ON 86/90 4", "0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|FIX§6|0|TERM|STD", "ON/OFF 90/86 5"}, aSeen)
+        Assert.Equal({"OFF/ON 86/90 4", "ON/OFF 90/86 5"}, aSeen)
         Assert.Equal("0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|FIX§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
     End Sub
 
