@@ -81,7 +81,7 @@ Public Class MsrTests
         Assert.Equal("/OK", h.LastArg.Command)
         Assert.Equal("Tipo di fornitura", sQuestion)
         Assert.Equal({"Quadro con regolazione", "Quadro solo potenza"}, aAnswers)
-        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno", "Materiale del quadro elettrico=Termoplastico, porta trasparente", "Regolazione ventilatori=Velocità fissa"}, aTree)
+        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno", "Materiale del quadro elettrico=Termoplastico, porta trasparente", "Regolazione ventilatori=Standard"}, aTree)
         Assert.Equal(2, iProtocol)
         Assert.Empty(h.Host.CalcFlags)
         h.Host.Values("GD.MSR.active") = 0.0
@@ -164,7 +164,7 @@ Public Class MsrTests
                 ' Right to the panel material, Down to the metal blind door: a dearer panel.
                 Key(oForm, Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down, Keys.Down)
                 aSeen.Add(Shown(oForm) & "|" & Find(Of Control)(oForm, "lblQePrice").Text)
-                ' Right to the fan control, Down from fixed speed to air quality, which needs a quality sensor.
+                ' Right to the fan control, Down from standard to air quality, which needs a quality sensor.
                 Key(oForm, Keys.Right, Keys.Down, Keys.Down)
                 aSeen.Add(Shown(oForm) & "|" & oError.Visible & "|" & oError.Text & "|" & Find(Of Control)(oForm, "lblStateConfig").Text)
                 Key(oForm, Keys.Left)
@@ -199,7 +199,7 @@ Public Class MsrTests
                 End Using
             End Sub)
         Assert.Equal({"OFF/ON 86/90 4", "ON/OFF 90/86 5"}, aSeen)
-        Assert.Equal("0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|FIX§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
+        Assert.Equal("0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
     End Sub
 
     <Fact>
