@@ -5,7 +5,6 @@ cd "$(dirname "$0")"
 dotnet build example/SellenixHost.vbproj -nologo -v q
 dotnet build tests/SELLENIX.Tests.vbproj -nologo -v q
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
-export MONO_IOMAP=all
 log=$(mktemp)
 set +e
 timeout 1800 xvfb-run -a mono "$runner" tests/bin/Debug/net48/SELLENIX.Tests.dll -noshadow -parallel none "$@" | tee "$log"

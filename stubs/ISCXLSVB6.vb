@@ -70,6 +70,8 @@ Namespace ISCXLSVB6
                 Return ValueOf(mSheet.Cell(sAddress))
             End Get
             Set(ByVal value As Object)
+                ' An empty value clears the range at once, as whole columns ("A:D") are a million rows.
+                If value Is Nothing OrElse (TypeOf value Is String AndAlso CStr(value) = "") Then mSheet.Range(sAddress).Clear(XLClearOptions.Contents) : Return
                 For Each oCell As IXLCell In mSheet.Range(sAddress).Cells(False)
                     Store(oCell, value)
                 Next
