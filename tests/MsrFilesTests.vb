@@ -126,7 +126,7 @@ Public Class MsrFilesTests
                 End Using
                 aSupply.Add(oForm.MSR.WhichAnswerChecked(0))
             End Sub)
-        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|TERM|STD", File.ReadAllLines(sFile).Single)
+        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|0|TERM|STD", File.ReadAllLines(sFile).Single)
         Assert.Equal({1, 0}, aSupply)
     End Sub
 
