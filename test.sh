@@ -7,7 +7,8 @@ dotnet build tests/SELLENIX.Tests.vbproj -nologo -v q
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
 log=$(mktemp)
 set +e
-timeout 1800 xvfb-run -a mono "$runner" tests/bin/Debug/net48/SELLENIX.Tests.dll -noshadow -parallel none "$@" | tee "$log"
+# A home of its own: the file dialogs start from no folder remembered by an earlier run.
+HOME=$(mktemp -d) timeout 1800 xvfb-run -a mono "$runner" tests/bin/Debug/net48/SELLENIX.Tests.dll -noshadow -parallel none "$@" | tee "$log"
 rc=${PIPESTATUS[0]}
 set -e
 summary=$(grep -E "Total: [0-9]+" "$log" | tail -n 1)
