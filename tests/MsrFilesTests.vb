@@ -1,9 +1,9 @@
-''' <summary>The MSR dialog's jobs that write files: the QE offer, the code comparison, the P&amp;ID XML and the configuration file.</summary>
+''' <summary>The MSR dialog's jobs that write files (the QE offer, the code comparison, the P&amp;ID XML, the configuration file) and the recovery of an RG2/RG4 configuration.</summary>
 Public Class MsrFilesTests
 
-    ''' <summary>Runs MSROPEN on msr.txt and, once the dialog has loaded, hands it to the user's part.</summary>
-    Private Shared Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg)) As HostRun
-        Dim h As New HostRun("msr.txt")
+    ''' <summary>Runs MSROPEN on msr.txt (or another host data file) and, once the dialog has loaded, hands it to the user's part.</summary>
+    Private Shared Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg), Optional ByVal sData As String = "msr.txt") As HostRun
+        Dim h As New HostRun(sData)
         Environment.CurrentDirectory = Root
         Dim iTicks As Integer = 0
         Using oTimer As New Timer With {.Interval = 250}, oBoxes As New Timer With {.Interval = 250}
@@ -153,5 +153,21 @@ Public Class MsrFilesTests
         Assert.Equal("0", sPrice)
         Assert.Equal(0, iProtocol)
         Assert.Equal({0, 0}, {"GD.MSR.valid", "GD.MSR.calc"}.Select(Function(k) CInt(h.Host.GetValue(k))))
+    End Sub
+
+    <Fact>
+    Public Sub RecoverTakesTheRg2Configuration()
+        ' msr.txt's RG2 block: key RG2, no cfg, the options as RG2 wrote them.
+        Dim sData As String = Path.Combine(Path.GetTempPath, "msr-rg2.txt")
+        File.WriteAllText(sData, File.ReadAllText(HostRun.DataPath("msr.txt")).Replace(vbLf & "#RG2 ", vbLf))
+        Dim aAnswers() As Integer = Nothing
+        Dim h As HostRun = OpenMsr(
+            Sub(oForm)
+                Click(oForm, "btnRecover")
+                aAnswers = Enumerable.Range(0, 7).Select(Function(q) oForm.MSR.WhichAnswerChecked(q)).ToArray
+                Click(oForm, "btnSave")
+            End Sub, sData)
+        Assert.Equal({0, 1, 1, 1, 3, 1, 0}, aAnswers)
+        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|1|PROT|MBTCP§3|1|AQ|QCO2§4|3|MAT|MEC§5|1|FAN|CAF§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
     End Sub
 End Class
