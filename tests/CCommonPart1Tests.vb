@@ -188,10 +188,6 @@ Public Class CCommonPart1Tests
             mTimer.Start()
         End Sub
 
-        Private Shared Function All(ByVal oParent As Control) As IEnumerable(Of Control)
-            Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(All(c)))
-        End Function
-
         Public Sub Dispose() Implements IDisposable.Dispose
             mTimer.Dispose()
         End Sub

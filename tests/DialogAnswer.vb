@@ -30,11 +30,20 @@ Friend Class DialogAnswer
         Next
     End Sub
 
-    Private Shared Function All(ByVal oParent As Control) As IEnumerable(Of Control)
-        Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(All(c)))
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         mTimer.Dispose()
     End Sub
 End Class
+
+''' <summary>What a user finds on a form.</summary>
+Friend Module FormControls
+    ''' <summary>A control and all the controls inside it, as a user sees them on a form.</summary>
+    Friend Function All(ByVal oParent As Control) As IEnumerable(Of Control)
+        Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(All(c)))
+    End Function
+
+    ''' <summary>The control of the form with that name, wherever it sits.</summary>
+    Friend Function Find(Of T As Control)(ByVal oForm As Form, ByVal sName As String) As T
+        Return CType(oForm.Controls.Find(sName, True)(0), T)
+    End Function
+End Module

@@ -45,14 +45,6 @@ Public Class MsrFilesTests
         End Get
     End Property
 
-    Private Shared Function All(ByVal oParent As Control) As IEnumerable(Of Control)
-        Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(All(c)))
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal oForm As Form, ByVal sName As String) As T
-        Return CType(oForm.Controls.Find(sName, True)(0), T)
-    End Function
-
     ''' <summary>Clicks a button and, where the job ends by opening its file with the system, which can fail here, goes on.</summary>
     Private Shared Sub Click(ByVal oForm As Form, ByVal sName As String)
         Try

@@ -28,10 +28,6 @@ Public Class MsrTests
         Return h
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal oForm As Form, ByVal sName As String) As T
-        Return CType(oForm.Controls.Find(sName, True)(0), T)
-    End Function
-
     ''' <summary>Raises a control's own event as a key press, click or focus loss does (OnKeyDown, OnClick, OnLeave).</summary>
     Private Shared Sub Raise(ByVal oControl As Control, ByVal sOn As String, ByVal e As EventArgs)
         oControl.GetType.GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType}, Nothing).Invoke(oControl, {e})
