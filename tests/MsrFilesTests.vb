@@ -1,13 +1,13 @@
 ''' <summary>The MSR dialog's jobs that write files (the QE offer, the code comparison, the P&amp;ID XML, the configuration file) and the recovery of an RG2/RG4 configuration.</summary>
 Public Class MsrFilesTests
 
-    ''' <summary>Runs MSROPEN on msr.txt (or another host data file) and, once the dialog has loaded, hands it to the user's part.</summary>
+    ''' <summary>
+    ''' Opens the dialog as the host does (MsrDialog.OpenMsr), hands it to the user's part and then
+    ''' leaves it by Exit; meanwhile a message box is answered as the user would: Yes (or OK), and
+    ''' No to saving on Exit.
+    ''' </summary>
     Private Shared Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg), Optional ByVal sData As String = "msr.txt") As HostRun
-        Dim h As New HostRun(sData)
-        Environment.CurrentDirectory = Root
-        Dim iTicks As Integer = 0
-        Using oTimer As New Timer With {.Interval = 250}, oBoxes As New Timer With {.Interval = 250}
-            ' A message box is answered as the user would: Yes (or OK), and No to saving on Exit.
+        Using oBoxes As New Timer With {.Interval = 250}
             AddHandler oBoxes.Tick,
                 Sub()
                     For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToArray
@@ -17,33 +17,17 @@ Public Class MsrFilesTests
                     Next
                 End Sub
             oBoxes.Start()
-            AddHandler oTimer.Tick,
-                Sub()
-                    Dim oForm As SELLENIX.formReg = Application.OpenForms.OfType(Of SELLENIX.formReg).FirstOrDefault
-                    If oForm Is Nothing Then Return
-                    iTicks += 1
-                    Dim bLoaded As Boolean = Find(Of TreeView)(oForm, "treeV").Nodes.Count > 0 AndAlso oForm.MSR.AllParts IsNot Nothing AndAlso oForm.MSR.tabIdraulic.Tables.Count = 8
-                    If Not bLoaded AndAlso iTicks < 240 Then Return
-                    oTimer.Stop()
-                    If iTicks < 240 Then oUser(oForm)
-                    Find(Of Button)(oForm, "btnExit").PerformClick()
-                End Sub
-            oTimer.Start()
-            h.Run("MSROPEN")
+            Return MsrDialog.OpenMsr(Sub(oForm)
+                                         oUser(oForm)
+                                         Find(Of Button)(oForm, "btnExit").PerformClick()
+                                     End Sub, Nothing, sData)
         End Using
-        Return h
     End Function
 
     ''' <summary>The files in the repo root whose names (Windows paths here) start with the text.</summary>
     Private Shared Function Written(ByVal sStart As String) As String()
         Return Directory.GetFiles(Root).Where(Function(f) Path.GetFileName(f).StartsWith(sStart)).ToArray
     End Function
-
-    Private Shared ReadOnly Property Root As String
-        Get
-            Return IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
-        End Get
-    End Property
 
     ''' <summary>Clicks a button and, where the job ends by opening its file with the system, which can fail here, goes on.</summary>
     Private Shared Sub Click(ByVal oForm As Form, ByVal sName As String)

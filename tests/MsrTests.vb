@@ -3,31 +3,6 @@ Imports System.Windows.Forms
 ''' <summary>The MSR configurator dialog, opened by the host's MSROPEN.</summary>
 Public Class MsrTests
 
-    ''' <summary>Runs MSROPEN on msr.txt and, once the dialog has loaded, hands it to the user's part.</summary>
-    Private Shared Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg), Optional ByVal oHost As Action(Of HostRun) = Nothing) As HostRun
-        Dim h As New HostRun("msr.txt")
-        If oHost IsNot Nothing Then oHost(h)
-        ' The dialog reads its files at the paths the code names, from the repo root.
-        Environment.CurrentDirectory = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
-        Dim iTicks As Integer = 0
-        Using oTimer As New Timer With {.Interval = 250}
-            AddHandler oTimer.Tick,
-                Sub()
-                    Dim oForm As SELLENIX.formReg = Application.OpenForms.OfType(Of SELLENIX.formReg).FirstOrDefault
-                    If oForm Is Nothing Then Return
-                    iTicks += 1
-                    ' The dialog loads its parts and hydraulic tables in the background after the tree.
-                    Dim bLoaded As Boolean = Find(Of TreeView)(oForm, "treeV").Nodes.Count > 0 AndAlso oForm.MSR.AllParts IsNot Nothing AndAlso oForm.MSR.tabIdraulic.Tables.Count = 8
-                    If Not bLoaded AndAlso iTicks < 240 Then Return
-                    oTimer.Stop()
-                    If iTicks >= 240 Then oForm.Close() Else oUser(oForm)
-                End Sub
-            oTimer.Start()
-            h.Run("MSROPEN")
-        End Using
-        Return h
-    End Function
-
     ''' <summary>Raises a control's own event as a key press, click or focus loss does (OnKeyDown, OnClick, OnLeave).</summary>
     Private Shared Sub Raise(ByVal oControl As Control, ByVal sOn As String, ByVal e As EventArgs)
         oControl.GetType.GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType}, Nothing).Invoke(oControl, {e})
@@ -253,3 +228,38 @@ Public Class MsrTests
         Assert.Equal("1", h.Host.GetValue("GD.MSR.FAB.namea"))
     End Sub
 End Class
+
+''' <summary>The MSR dialog as the host opens it.</summary>
+Friend Module MsrDialog
+    ''' <summary>Runs MSROPEN on the host data file (msr.txt) and, once the dialog has loaded, hands it to the user's part.</summary>
+    Friend Function OpenMsr(ByVal oUser As Action(Of SELLENIX.formReg), Optional ByVal oHost As Action(Of HostRun) = Nothing, Optional ByVal sData As String = "msr.txt") As HostRun
+        Dim h As New HostRun(sData)
+        If oHost IsNot Nothing Then oHost(h)
+        ' The dialog reads its files at the paths the code names, from the repo root.
+        Environment.CurrentDirectory = Root
+        Dim iTicks As Integer = 0
+        Using oTimer As New Timer With {.Interval = 250}
+            AddHandler oTimer.Tick,
+                Sub()
+                    Dim oForm As SELLENIX.formReg = Application.OpenForms.OfType(Of SELLENIX.formReg).FirstOrDefault
+                    If oForm Is Nothing Then Return
+                    iTicks += 1
+                    ' The dialog loads its parts and hydraulic tables in the background after the tree.
+                    Dim bLoaded As Boolean = Find(Of TreeView)(oForm, "treeV").Nodes.Count > 0 AndAlso oForm.MSR.AllParts IsNot Nothing AndAlso oForm.MSR.tabIdraulic.Tables.Count = 8
+                    If Not bLoaded AndAlso iTicks < 240 Then Return
+                    oTimer.Stop()
+                    If iTicks >= 240 Then oForm.Close() Else oUser(oForm)
+                End Sub
+            oTimer.Start()
+            h.Run("MSROPEN")
+        End Using
+        Return h
+    End Function
+
+    ''' <summary>The repo root, where the MSR data files lie at the paths the code names.</summary>
+    Friend ReadOnly Property Root As String
+        Get
+            Return IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
+        End Get
+    End Property
+End Module
