@@ -343,7 +343,7 @@ Partial Friend Class CCOMMON
 
                     Dim conta_se As Integer = 0
 
-                    For conta_se = 0 To ListaSE.Count
+                    For Each conta_se In ListaSE
 
                         ProdCT = CStr(O.GetValue("SE" & conta_se & ".OUT.classkz"))
                         KzClassSe = CStr(O.GetValue("SE" & conta_se & ".CAD.xvtstore")) ' VANO CAD

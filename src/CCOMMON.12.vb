@@ -376,7 +376,7 @@ Partial Friend Class CCOMMON
     nTuboGrandezza = CInt(O.GetValue(sDescrizione & "conin"))
     nProfondita = CInt(O.GetValue(sDescrizione & "deptht"))
 
-    sTipoImol = O.GetValue(sDescrizione & ".classkz")
+    sTipoImol = O.GetValue(sDescrizione & "classkz")
 
     If ii_Ranghi = 1 And nTuboGrandezza < 26 And nProfondita < 100 Then
       nResult = nProfondita

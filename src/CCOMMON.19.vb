@@ -452,7 +452,7 @@ uscita:
 
                     If vMatP <> 0 Then
                         nMatP = FA_MaterialeZoccolo(oArg)
-                        cMatP = O.ExecuteString("{M:MATCOD;" & nMatP & ";2")
+                        cMatP = O.ExecuteString("{M:MATCOD;" & nMatP & ";2}")
                     End If
 
                     'dimensioni

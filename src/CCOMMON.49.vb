@@ -235,7 +235,7 @@ Partial Friend Class CCOMMON
 
             SK_FLEXPARTS = O.ToStr(O.ToRound(dPriceT, 2, 0.5))
         Else
-            SK_FLEXPARTS = O.ToStr(O.ToRound(dKg1 + dKg2 + dKg3 + dKg4, 0, 0.5))
+            SK_FLEXPARTS = O.ToStr(O.ToRound(dKg1 + dKg2 + dKg3, 0, 0.5))
         End If
 
         oArg.Command = "/OK"

@@ -59,7 +59,7 @@ Partial Friend Class CCOMMON
     End Function
 
     Public Function i_FilterRA(iFa, iFb, iMat)
-        Dim ZZ
+        Dim ZZ, sCod1
 
         ' The smaller side goes into iFa; the parameters are ByVal, so the caller's values
         ' stay as they were.

@@ -8,7 +8,7 @@ Partial Friend Class CCOMMON
 
         ' Clear height and width in millimetres give the cross-section in square metres, e.g. 2000
         ' × 1500 gives 3.0.
-        d = O.GetValue("SE.OUT.IntHeigth") / 1000 * O.GetValue("SE.OUT.IntWidth") / 1000
+        d = O.GetValue("SE.OUT.IntHeight") / 1000 * O.GetValue("SE.OUT.IntWidth") / 1000
 
 
         For t = 1 To n
@@ -144,6 +144,7 @@ Partial Friend Class CCOMMON
         dLomega = O.ToVal(OPROFILELEN(oArg))
 
         Dim iArea
+        d = 0
         For iArea = 1 To 4
             d = d + O.ToVal(OPROFILEQTA(iArea))
         Next iArea

@@ -448,7 +448,7 @@ Partial Friend Class CCOMMON
 
         If Add = 1 And Ef = "FR" Then 'Questa parte controlla se sia il caso di mettere il filtro FM mentre mancanza di materiale
             Dim ModelStringFM As String = "FM" & O.GetValue("UN1.US.model")
-            Dim UnitID As Integer = O.ExecuteString("{MI:LOOKUP;U01ID;tblUnit01;U01TextS='" & ModelStringFM & "'")
+            Dim UnitID As Integer = O.ExecuteString("{MI:LOOKUP;U01ID;tblUnit01;U01TextS='" & ModelStringFM & "'}")
             Dim vIDsString = "select FqID from tblFilQta where U01ID=" & UnitID & " AND FilSTID=5" 'filqta 5 è il tipo di filtro F8
 
             ' No F8 quantity row for this FM model clears the flag. If the query throws, the

@@ -1,7 +1,7 @@
 ' Stand-in for the ADODB library (ActiveX Data Objects), which can't be had here: an in-memory
 ' Recordset over a System.Data.DataTable with the members that SELLENIX calls. Filter takes a
-' DataTable expression such as "X_Flag<=2" or FilterGroupEnum.adFilterNone; Sort takes one field,
-' optionally followed by ASC or DESC, and keeps the order of equal rows. Field values are written
+' DataTable expression such as "X_Flag<=2" or FilterGroupEnum.adFilterNone; Sort takes fields separated
+' by commas, each optionally followed by ASC or DESC, and keeps the order of equal rows. Field values are written
 ' to the table at once.
 Namespace ADODB
     Public Enum FilterGroupEnum
@@ -57,16 +57,19 @@ Namespace ADODB
                 Dim oSelected As New HashSet(Of DataRow)(mTable.Select(sFilter))
                 rows = mTable.Rows.Cast(Of DataRow)().Where(Function(r) oSelected.Contains(r))
             End If
-            If mSort.Trim <> "" Then
-                Dim aSort() As String = mSort.Trim.Split(" "c)
+            Dim oSorted As IOrderedEnumerable(Of DataRow) = Nothing
+            For Each sPart As String In mSort.Split(","c).Where(Function(s) s.Trim <> "")
+                Dim aSort() As String = sPart.Trim.Split(" "c)
                 Dim sField As String = aSort(0).Trim("["c, "]"c)
                 Dim oKey As Func(Of DataRow, Object) = Function(r) r(sField)
-                If aSort.Length > 1 AndAlso aSort(aSort.Length - 1).ToUpperInvariant = "DESC" Then
-                    rows = rows.OrderByDescending(oKey, New ValueComparer)
+                Dim bDesc As Boolean = aSort.Length > 1 AndAlso aSort(aSort.Length - 1).ToUpperInvariant = "DESC"
+                If oSorted Is Nothing Then
+                    oSorted = If(bDesc, rows.OrderByDescending(oKey, New ValueComparer), rows.OrderBy(oKey, New ValueComparer))
                 Else
-                    rows = rows.OrderBy(oKey, New ValueComparer)
+                    oSorted = If(bDesc, oSorted.ThenByDescending(oKey, New ValueComparer), oSorted.ThenBy(oKey, New ValueComparer))
                 End If
-            End If
+            Next
+            If oSorted IsNot Nothing Then rows = oSorted
             mView = rows.ToList
             mPos = 0
         End Sub

@@ -62,7 +62,8 @@ Namespace airCalcMacroWrapper
         ''' <summary>
         ''' Reads a host data file: sections [values], [functions], [prices], [kg], [times] of
         ''' KEY = VALUE lines, and [table NAME] sections whose first line names the columns and
-        ''' whose other lines are rows, separated by ';'. Lines starting with # are comments.
+        ''' whose other lines are rows, separated by ';' (a cell in double quotes may hold ';').
+        ''' Lines starting with # are comments.
         ''' </summary>
         Public Sub LoadData(ByVal sPath As String)
             Dim sSection As String = ""
@@ -83,7 +84,7 @@ Namespace airCalcMacroWrapper
                     Continue For
                 End If
                 If oTable IsNot Nothing Then
-                    aRows.Add(sRaw.Split(";"c).Select(Function(s) s.Trim).ToArray)
+                    aRows.Add(Regex.Split(sRaw, ";(?=(?:[^""]*""[^""]*"")*[^""]*$)").Select(Function(s) s.Trim.Trim(""""c)).ToArray)
                     Continue For
                 End If
                 Dim iEq As Integer = sLine.IndexOf("="c)
@@ -138,18 +139,19 @@ Namespace airCalcMacroWrapper
 
 #Region " values "
         ''' <summary>
-        ''' A value of the store (the key without surrounding blanks). A key it lacks reads "" when
-        ''' other fields of its object are there, else "?", the host's answer for a field of a unit,
-        ''' section or accessory that doesn't exist, as the callers test for.
+        ''' A value of the store (the key without surrounding blanks or braces). A key it lacks
+        ''' reads "" when other fields of its object are there, else "?", the host's answer for a
+        ''' field of a unit, section or accessory that doesn't exist, as the callers test for.
         ''' </summary>
         Public Function GetValue(ByVal sKey As String) As Object
             Dim oVal As Object = Nothing
-            sKey = sKey.Trim
+            sKey = sKey.Trim.TrimStart("{"c).TrimEnd("}"c).Trim
             If Values.TryGetValue(sKey, oVal) Then Return oVal
             ' A field that the store lacks is empty when its object (the key up to its last dot) has
-            ' other fields, else the object doesn't exist.
+            ' other fields, else the object doesn't exist. An id (AC.85) is an object itself.
             Dim iDot As Integer = sKey.LastIndexOf("."c)
-            If iDot > 0 AndAlso Values.Keys.Any(Function(k) k.StartsWith(sKey.Substring(0, iDot + 1), StringComparison.OrdinalIgnoreCase)) Then Return ""
+            If IsNumeric(sKey.Substring(iDot + 1)) Then iDot = sKey.Length
+            If iDot > 0 AndAlso Values.Keys.Any(Function(k) k.StartsWith(sKey.Substring(0, iDot) & ".", StringComparison.OrdinalIgnoreCase)) Then Return ""
             Return "?"
         End Function
 
@@ -194,7 +196,7 @@ Namespace airCalcMacroWrapper
                 If Not bFound Then Throw New MissingMemberException("Macro command not found: " & aParts(0).Substring(2))
                 Return oResult
             ElseIf aParts(0).StartsWith("MI:", StringComparison.OrdinalIgnoreCase) Then
-                Return Execute(aParts(0).Substring(3), aArgs)
+                Return Execute(aParts(0).Substring(3).Trim, aArgs)
             End If
             Dim aKey() As String = sToken.Split(","c)
             Return GetValue(aKey(0).Trim)
@@ -211,8 +213,7 @@ Namespace airCalcMacroWrapper
                 Case "LISTTEST"
                     If aArgs.Length = 3 Then Return If(ListTest(ToStr(aArgs(0)), ToStr(aArgs(1)), aArgs(2)), 1, 0)
                 Case "LOOKUP"
-                    ' A condition may quote its texts with " as well as with '.
-                    If aArgs.Length = 3 Then Return Lookup(ToStr(aArgs(0)), ToStr(aArgs(1)), ToStr(aArgs(2)).Replace(""""c, "'"c))
+                    If aArgs.Length = 3 Then Return Lookup(ToStr(aArgs(0)), ToStr(aArgs(1)), ToStr(aArgs(2)))
             End Select
             For n As Integer = aArgs.Length To 0 Step -1
                 Dim sKey As String = String.Join(";", {sName}.Concat(aArgs.Take(n).Select(Function(a) ToStr(a))))
@@ -330,9 +331,12 @@ Namespace airCalcMacroWrapper
             Return oTable
         End Function
 
-        ''' <summary>Field of the first row of the table that meets the condition; "" when none does.</summary>
+        ''' <summary>
+        ''' Field of the first row of the table that meets the condition (its texts quoted with " or
+        ''' '); "" when none does.
+        ''' </summary>
         Public Function Lookup(ByVal sField As String, ByVal sTable As String, ByVal sWhere As String) As Object
-            Dim aRows() As DataRow = Table(sTable).Select(sWhere)
+            Dim aRows() As DataRow = Table(sTable).Select(sWhere.Replace(""""c, "'"c))
             If aRows.Length = 0 Then Return ""
             Return aRows(0)(sField)
         End Function
