@@ -29,6 +29,9 @@ Public Class CCommonPart1Tests
         Assert.Equal("7.9", h.Run("FA_GETPRICE", "Cerniera_Alluminio"))
         Assert.Equal("-1", h.Run("FA_GETPRICE", "NOSUCHPART"))
         Assert.Equal("/ERRORE", h.LastArg.Command)
+        ' A partition 900 high takes the lowest catalogued height above it, 1000: 40 x 0.9 for each of
+        ' the 2 pieces of 2500 wide.
+        Assert.Equal(72.0, h.Run("FA_SEP_PACCO", "PREZZO"))
     End Sub
 
     <Fact>
@@ -44,6 +47,10 @@ Public Class CCommonPart1Tests
         Assert.Equal("3/8""", h.Run("FA_DatiBatteria", "DIAMETROTUBI"))
         Assert.Equal("", h.Run("FA_DatiBatteria", "NOSUCHITEM"))
         Assert.Equal("/OK", h.LastArg.Command)
+        ' 4 rows of 50 mm, 250 deep: capped at 160, but a CK2 coil keeps its depth.
+        Assert.Equal(160, h.Run("FA_SpessoreBatteriaSE"))
+        h.Host.Values("SE.CO1.OUT.classkz") = "CK2"
+        Assert.Equal(250, h.Run("FA_SpessoreBatteriaSE"))
     End Sub
 
     <Fact>
@@ -65,6 +72,13 @@ Public Class CCommonPart1Tests
         Dim sSplit As String = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
         Assert.Equal({"Sotto+Ruota; 1500; 1800; 1534; 1450;0; 2400;Rot E1", "Sopra; 1500; 893; 1534; 350;0; 2400;Rot E2"},
                      sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+        ' Without the compressor's position the unit ships whole, with the parts of DS.SE's sections.
+        h.Host.Values("SC21.INP.PosZ") = 0.0
+        h.Host.Values("DS.SE") = "5,6"
+        sSplit = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
+        Assert.Equal({"; 1500; 1870; 1534; 900;0; 2400;DS 1", "PROD; 275; 712; 365; 22;0; 2400;Prod E1",
+                      "Lupo; 300; 500; 800; 99;0; 2400;Lupo E2", "VT; 400; 300; 600; 99;0; 2400;VanoT E3"},
+                     sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
     <Fact>
@@ -79,6 +93,8 @@ Public Class CCommonPart1Tests
         Assert.Equal(1, h.Run("FA_checkJS", "5"))
         h.Host.Values("SC5.Out.width") = 290.0
         Assert.Equal(0, h.Run("FA_checkJS", "5"))
+        ' The base frame AC13 of material 5 gives the compartment's field 7 its code.
+        Assert.Contains("@7#AISI@", h.Run("FA_R_Vano", "P"))
     End Sub
 
     <Fact>
@@ -105,6 +121,7 @@ Public Class CCommonPart1Tests
         Dim h = Host()
         Assert.Equal("EL-OC15;Produttore EL-OC;1;0|DV21-1200;Distributore DV;2;0|DS22;Tubo Vapore TPV;8;0|" &
                      "KS-10;Tubo Condensa EPDM;8;0|RACK-EL-M;Supporto Prod Esterno RACK-EL-M;1;0", h.Run("makeCodeCondair"))
+        Assert.Equal("CND-EL15 Generatore di vapore EL15(400V)+DV21", h.Run("FA_HumData", 1, "DESC"))
     End Sub
 
     <Fact>
@@ -144,6 +161,7 @@ Public Class CCommonPart1Tests
         Assert.Equal("Panel 50 mm, rock wool", h.Host.GetValue("GD.CT.classtx"))
         Assert.Equal({"GD 0", "SE 1", "SE 2", "SE 3", "SE 4", "RT 1", "RT 2"}, h.Host.CalcFlags)
         Assert.Contains("Setting MoldelBox PZL10", h.Host.Errors.Single)
+        Assert.Equal(2, h.Run("IsProd2")) ' level 8 may open MENU_PROD2
     End Sub
 
     <Fact>
@@ -166,6 +184,7 @@ Public Class CCommonPart1Tests
         Assert.Equal(True, h.Run("TF", "GD.DES.fmode", ">=2"))
         Assert.Equal(False, h.Run("TF", "GD.DES.fmode", "<2"))
         Assert.Equal(False, h.Run("TF", "GD.DES.fmode", "2"))
+        Assert.Equal("YES", h.Run("FA_IF", "GD.DES.fmode", "3", "YES", "NO"))
         Assert.Equal("b", h.Run("FA_SPLIT", "a-b-c", "-", 2))
         Assert.Equal("", h.Run("FA_SPLIT", "a-b-c", "-", 4))
         Assert.Equal("x-2", h.Run("FA_ReplaceTxt", "x-1", "1", "2"))

@@ -17,14 +17,29 @@ Public Class CCommonPart2Tests
         Assert.Equal(Math.Round(dKg, 2), CDbl(h.Run("FA_Vent_PF", "PESO")), 6)
         Assert.Equal(42.0, CDbl(h.Run("FA_Vent_PF", "TIMEA")))
         Assert.Equal("/OK", h.LastArg.Command)
+        ' The radial box: long edges 1496 x 124 and short 908 x 85 of 2.5 mm, two each, the motor
+        ' frame 560 x 460 of 2.5 mm, the flange 1000 x 800 less 500 x 500 of 1.4 mm.
+        Dim dKgR As Double = (1.496 * 0.124 * 2 + 0.908 * 0.085 * 2 + 0.56 * 0.46) * Kg1 * 2.5 + (0.8 - 0.25) * Kg1 * 1.4
+        Assert.Equal(Math.Round(dKgR * Pr1, 2), CDbl(h.Run("FA_Vent_Radiale", "PREZZO")), 6)
         h.Host.Values("CO.INP.fsdesign") = 1.0
         Assert.Equal(109.0, CDbl(h.Run("FA_Vent_PF", "TIMEA")))
     End Sub
 
     <Fact>
     Public Sub CasingPartsListWeighsTheDrainPan()
+        Dim h = Host()
         ' (1000 + 2 x 50) x (600 + 2 x 50 + 45) mm of 1.5 mm sheet of material 2.
-        Assert.Equal(CStr(Math.Round(1.1 * 0.745 * Kg2 * 1.5)), Host().Run("SK_DRAINPAN"))
+        Assert.Equal(CStr(Math.Round(1.1 * 0.745 * Kg2 * 1.5)), h.Run("SK_DRAINPAN"))
+        ' Cloth 0.5 x 3.62 m, profiles 1.8 x 3.6 m and corners 0.96 kg, whatever another part weighed before.
+        h.Run("SK_WSGPRICE", "KG")
+        Assert.Equal("9", h.Run("SK_FLEXPARTS", "KG", 1200, 600, 1, 80))
+        ' Ready-made frames for two filter stages: 2 of 300 x 300 (302) at 20, 1 of 500 x 300 (305)
+        ' at 30, and 3 kg of rails at 5.
+        For Each kv In {("CO.OUT.FHnd", 2), ("CO.OUT.STP1.Fqta", 2), ("CO.OUT.STP1.SizeFA", 300), ("CO.OUT.STP1.SizeFB", 300),
+                        ("CO.OUT.STP2.Fqta", 1), ("CO.OUT.STP2.SizeFA", 500), ("CO.OUT.STP2.SizeFB", 300), ("CO.OUT.STP3.Fqta", 0)}
+            h.Host.Values(kv.Item1) = CDbl(kv.Item2)
+        Next
+        Assert.Equal("85", h.Run("SK_FILTERAILSFH", "PRS"))
     End Sub
 
     <Fact>
@@ -47,6 +62,10 @@ Public Class CCommonPart2Tests
         Assert.Equal("MAT-AISI", h.Run("MATCOD", 2))
         ' Roof 1.2 x 3.0 m with an overhang on side 5: (1.2 + 0.1) x (3.0 + 0.05) x 1.1.
         Assert.Equal(CStr(Math.Round(1.3 * 3.05 * 1.1, 2)), h.Run("ROOFDATA", "QM"))
+        ' Unit 5 of series 2 is 1300 x 1100 x 2500; its base frame, 100 high and 50 wide, of 2 mm:
+        ' 2 x (1.3 + 2.5) m x 0.2 m.
+        Assert.Equal("1100", h.Run("DGKData", "H"))
+        Assert.Equal(CStr(Math.Round(7.6 * 0.2 * Kg1 * 2)), h.Run("SK_BASEFRAME", "KG"))
     End Sub
 
     <Fact>
@@ -57,6 +76,11 @@ Public Class CCommonPart2Tests
         Assert.Equal("19.14", h.Run("PROFILEKG"))
         ' Panels 10 m² x 6, profile 20.08 m x 2, 7 omega pieces x 1.5, rounded up.
         Assert.Equal(CStr(Math.Ceiling(10 * 6 + 20.08 * 2 + 7 * 1.5)), h.Run("CASINGASSTIME"))
+        ' Cleaning: 10 m² at 0.5 (7 omega pieces) and 0.1, 12 profiles at 0.05, 10 m of omega at 0.3,
+        ' 9.6 rounded up; the same on a second call.
+        Assert.Equal("10", h.Run("CASINGLABTIME"))
+        Assert.Equal("10", h.Run("CASINGLABTIME"))
+        Assert.Equal(2, h.Run("TimeIndex", 1, 0.5)) ' 1.0 x 0.8 m: under 1 m², not under 0.5
     End Sub
 
     <Fact>
@@ -153,7 +177,9 @@ Public Class CCommonPart2Tests
         h.Host.Values("SC12.OUT.classkz") = "ELP"
         Assert.True(h.Run("FA_ExistQE"))
         Assert.Equal("ANGV2", h.Run("FA_ANGOLARE", "PVCV", 50, "G"))
-        Assert.Equal(85, h.Run("NumbAssForMSR")) ' accessory 160: 160 mod 75 + 75, a free id
+        ' Accessory 160: 160 mod 75 + 75 is 85, taken, as is 85 + 75, so 86.
+        Assert.Equal(86, h.Run("NumbAssForMSR"))
+        Assert.Equal(1, h.Run("FA_FilFHinclined", 1, "FR")) ' FM12 has an F8 stage
         Assert.Equal("Fast", h.Run("FA_UserCompany")) ' user 7 of level 8
         Assert.False(h.Run("IsInternalUser"))
         Assert.True(h.Run("db2reg"))
