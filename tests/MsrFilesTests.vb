@@ -54,7 +54,7 @@ Public Class MsrFilesTests
         Assert.Equal("8312045", CellOf(sFile, "ScT_QE", "C2"))
         Assert.Equal("GR35C-ZID.DC.CR", CellOf(sFile, "ScT_QE", "C47"))
         Assert.Equal("Allarme Ventilatore Mandata", CellOf(sFile, "ListIO", "D12"))
-        Assert.Equal({"Q", "Tipo di fornitura", "Quadro con regolazione"}, {"A3", "B3", "B4"}.Select(Function(c) CellOf(sFile, "QuestionsAnswer", c)))
+        Assert.Equal({"Q", "ID0000: Tipo di fornitura", "Quadro con regolazione"}, {"A3", "B3", "B4"}.Select(Function(c) CellOf(sFile, "QuestionsAnswer", c)))
     End Sub
 
     <Fact>
@@ -68,7 +68,7 @@ Public Class MsrFilesTests
                     Click(oForm, "btnCompare")
                 End Sub)
             Assert.Equal({"OLD", "Avviso_Qe_16", "Avviso_Qe_8", Nothing, "NEW", "Avviso_Qe_1", "CanalineDiPotenza", "230", "H:600 L:500 P:200"},
-                         {"A1", "B2", "B4", "B5", "F1", "G2", "G6", "C7", "C8"}.Select(Function(c) CellOf(sFile, "sheetCompare", c)))
+                         {"A1", "B2", "B4", "B5", "F1", "G2", "G7", "C7", "C8"}.Select(Function(c) CellOf(sFile, "sheetCompare", c)))
         Finally
             ' The job fills the shipped workbook in place.
             File.WriteAllBytes(Path.Combine(Root, sFile), aTemplate)
@@ -102,7 +102,7 @@ Public Class MsrFilesTests
                 End Using
                 aSupply.Add(oForm.MSR.WhichAnswerChecked(0))
             End Sub)
-        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|0|TERM|STD", File.ReadAllLines(sFile).Single)
+        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|1|TERM|TOUCH§8|0|DOC|IO", File.ReadAllLines(sFile).Single)
         Assert.Equal({1, 0}, aSupply)
     End Sub
 
@@ -112,9 +112,10 @@ Public Class MsrFilesTests
         File.Delete(sFile)
         OpenMsr(Sub(oForm) Click(oForm, "btnPreviousConfig"))
         Dim aLines() As String = File.ReadAllLines(sFile)
-        Assert.Equal({"DOMANDA:    Tipo di fornitura", "RISPOSTA:    Quadro con regolazione"}, aLines.Take(2))
-        Assert.Equal(6, aLines.Count(Function(l) l.StartsWith("RISPOSTA:")))
+        Assert.Equal({"DOMANDA:    ID0000: Tipo di fornitura", "RISPOSTA:    Quadro con regolazione"}, aLines.Take(2))
+        Assert.Equal(8, aLines.Count(Function(l) l.StartsWith("RISPOSTA:")))
         Assert.Contains("RISPOSTA:    BACnet IP", aLines)
+        Assert.Contains("RISPOSTA:    Terminale touch", aLines)
     End Sub
 
     <Fact>
@@ -140,10 +141,10 @@ Public Class MsrFilesTests
         Dim h As HostRun = OpenMsr(
             Sub(oForm)
                 Click(oForm, "btnRecover")
-                aAnswers = Enumerable.Range(0, 7).Select(Function(q) oForm.MSR.WhichAnswerChecked(q)).ToArray
+                aAnswers = Enumerable.Range(0, 9).Select(Function(q) oForm.MSR.WhichAnswerChecked(q)).ToArray
                 Click(oForm, "btnSave")
             End Sub, sData)
-        Assert.Equal({0, 1, 1, 1, 3, 1, 0}, aAnswers)
-        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|1|PROT|MBTCP§3|1|AQ|QCO2§4|3|MAT|MEC§5|1|FAN|CAF§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
+        Assert.Equal({0, 1, 1, 1, 3, 1, 1, -1, 0}, aAnswers)
+        Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|1|PROT|MBTCP§3|1|AQ|QCO2§4|3|MAT|MEC§5|1|FAN|CAF§6|1|TERM|TOUCH§8|0|DOC|IO", h.Host.GetValue("GD.MSR.cfg"))
     End Sub
 End Class

@@ -50,9 +50,9 @@ Public Class MsrTests
                 Find(Of Button)(oForm, "btnExit").PerformClick()
             End Sub)
         Assert.Equal("/OK", h.LastArg.Command)
-        Assert.Equal("Tipo di fornitura", sQuestion)
+        Assert.Equal("ID0000: Tipo di fornitura", sQuestion)
         Assert.Equal({"Quadro con regolazione", "Quadro solo potenza"}, aAnswers)
-        Assert.Equal({"Tipo di fornitura=Quadro con regolazione", "Protocollo di comunicazione=BACnet IP", "Controllo qualità aria=Nessuno", "Materiale del quadro elettrico=Termoplastico, porta trasparente", "Regolazione ventilatori=Standard"}, aTree)
+        Assert.Equal({"ID0000: Tipo di fornitura=Quadro con regolazione", "ID0002: Protocollo di comunicazione=BACnet IP", "ID0003: Controllo qualità aria=Nessuno", "ID0004: Materiale del quadro elettrico=Termoplastico, porta trasparente", "ID0005: Regolazione ventilatori=Standard", "ID0006: Terminale utente=Terminale touch"}, aTree)
         Assert.Equal(2, iProtocol)
         Assert.Empty(h.Host.CalcFlags)
         h.Host.Values("GD.MSR.active") = 0.0
@@ -65,18 +65,20 @@ Public Class MsrTests
         Dim h As HostRun = OpenMsr(
             Sub(oForm)
                 Find(Of RadioButton)(oForm, "radioBtn1").PerformClick()
-                sStatus = Find(Of Control)(oForm, "lblStateConfig").Text
+                sStatus = Find(Of Control)(oForm, "lblQePrice").Text & "|" & Find(Of Control)(oForm, "lblStateConfig").Text
                 Find(Of Button)(oForm, "btnSave").PerformClick()
                 sStatus &= "|" & Find(Of Control)(oForm, "lblStateConfig").Text & "|" & Find(Of Control)(oForm, "btnSave").Visible
                 Find(Of Button)(oForm, "btnExit").PerformClick()
             End Sub)
-        Assert.Equal("Config non salvata|Config Salvata|False", sStatus)
-        Assert.Equal("0|1|SUP|POW§4|0|MAT|PLT", h.Host.GetValue("GD.MSR.cfg"))
+        ' The power-only panel has its own price (230 with control).
+        Assert.Equal("216|Config non salvata|Config Salvata|False", sStatus)
+        Assert.Equal("0|1|SUP|POW§4|0|MAT|PLT§7|0|SPACE|NOSP§8|0|DOC|IO", h.Host.GetValue("GD.MSR.cfg"))
         Assert.Equal("RG 0.2", h.Host.GetValue("GD.MSR.key"))
         Assert.Equal("CFT~CH1~CFANF~CMOT~", h.Host.GetValue("GD.MSR.schema"))
         Assert.Contains("§Id0opz-1|3|GD|O|1|0||Quadro solo potenza|§", CStr(h.Host.GetValue("GD.MSR.opts")))
         Assert.Contains("§5|SE3|1|1|CanalineDiPotenza|CanalineDiPotenza||1|", CStr(h.Host.GetValue("GD.MSR.parts")))
-        Assert.Equal("0§4~SUP|MAT", h.Host.GetValue("GD.MSR.msgs"))
+        Assert.Contains("|Avviso_Qe_14|Avviso Avviso_Qe_14||1||||||1|0|0|0|0|0|0|0|0|0|0|0|0|0|216|", CStr(h.Host.GetValue("GD.MSR.parts")))
+        Assert.Equal("0§4§7§8~SUP|MAT|SPACE|DOC", h.Host.GetValue("GD.MSR.msgs"))
         Assert.Equal(2, CInt(h.Host.GetValue("GD.MSR.calc")))
         Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.valid")))
         Assert.Contains("GD", h.Host.CalcFlags)
@@ -103,8 +105,23 @@ Public Class MsrTests
                 aSeen.Add(Shown(oForm))
                 Find(Of Button)(oForm, "btnExit").PerformClick()
             End Sub)
-        Assert.Equal({"Protocollo di comunicazione=True", "Controllo qualità aria=False", "Protocollo di comunicazione=True",
-                      "Controllo qualità aria=Nessuno", "Protocollo di comunicazione=BACnet IP", "Materiale del quadro elettrico=Termoplastico, porta trasparente"}, aSeen)
+        Assert.Equal({"ID0002: Protocollo di comunicazione=True", "ID0003: Controllo qualità aria=False", "ID0002: Protocollo di comunicazione=True",
+                      "ID0003: Controllo qualità aria=Nessuno", "ID0002: Protocollo di comunicazione=BACnet IP", "ID0004: Materiale del quadro elettrico=Termoplastico, porta trasparente"}, aSeen)
+    End Sub
+
+    <Fact>
+    Public Sub TheTerminalQuestionIsAnsweredAndSaved()
+        Dim sShown As String = Nothing
+        Dim h As HostRun = OpenMsr(
+            Sub(oForm)
+                ' Right five times to the last question shown, with its saved answer; Up to the standard terminal.
+                Key(oForm, Keys.Right, Keys.Right, Keys.Right, Keys.Right, Keys.Right)
+                sShown = Shown(oForm)
+                Key(oForm, Keys.Up, Keys.Control Or Keys.S)
+                Find(Of Button)(oForm, "btnExit").PerformClick()
+            End Sub)
+        Assert.Equal("ID0006: Terminale utente=Terminale touch", sShown)
+        Assert.Contains("§6|0|TERM|STD§", CStr(h.Host.GetValue("GD.MSR.cfg")))
     End Sub
 
     <Fact>
@@ -120,7 +137,7 @@ Public Class MsrTests
                 Find(Of Button)(oForm, "btnSave").PerformClick()
                 Find(Of Button)(oForm, "btnExit").PerformClick()
             End Sub)
-        Assert.Equal({"Type of supply|Panel with control|Exit", "Type de fourniture|Tableau avec régulation|Sortir", "Tipo di fornitura|Quadro con regolazione|Esci"}, aSeen)
+        Assert.Equal({"ID0000: Type of supply|Panel with control|Exit", "ID0000: Type de fourniture|Tableau avec régulation|Sortir", "ID0000: Tipo di fornitura|Quadro con regolazione|Esci"}, aSeen)
         Assert.Equal(1, CInt(h.Host.GetValue("GD.MSR.id")))
     End Sub
 
@@ -139,17 +156,18 @@ Public Class MsrTests
                 Key(oForm, Keys.Right, Keys.Down, Keys.Down)
                 aSeen.Add(Shown(oForm) & "|" & oError.Visible & "|" & oError.Text & "|" & Find(Of Control)(oForm, "lblStateConfig").Text)
                 Key(oForm, Keys.Left)
-                oColour = Find(Of TreeView)(oForm, "treeV").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Regolazione ventilatori").ForeColor
-                ' E leads to the question of the first error; Up picks constant airflow, which clears it.
+                oColour = Find(Of TreeView)(oForm, "treeV").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "ID0005: Regolazione ventilatori").ForeColor
+                ' In English, E leads to the question of the first error; Up picks constant airflow, which clears it.
+                Find(Of Control)(oForm, "languageComboBox").Controls.OfType(Of ComboBox).First.SelectedItem = "English"
                 Key(oForm, Keys.E, Keys.Up)
                 aSeen.Add(Shown(oForm) & "|" & oError.Visible)
                 Using AnswerMessageBox("No")
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
-        Assert.Equal({"0", "Materiale del quadro elettrico=Metallo, porta cieca|437",
-                      "Regolazione ventilatori=Qualità aria|True|Regola: Con la regolazione qualità aria scegliere una sonda CO2 o VOC|Config Con Errori",
-                      "Regolazione ventilatori=Portata costante|False"}, aSeen)
+        Assert.Equal({"0", "ID0004: Materiale del quadro elettrico=Metallo, porta cieca|437",
+                      "ID0005: Regolazione ventilatori=Qualità aria|True|ID0005: Con la regolazione qualità aria scegliere una sonda CO2 o VOC|Config Con Errori",
+                      "ID0005: Fan control=Constant airflow|False"}, aSeen)
         Assert.Equal(System.Drawing.Color.Red, oColour)
     End Sub
 
@@ -169,8 +187,8 @@ Public Class MsrTests
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
-        Assert.Equal({"OFF/ON 86/90 4", "ON/OFF 90/86 5"}, aSeen)
-        Assert.Equal("0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|0|TERM|STD", h.Host.GetValue("GD.MSR.cfg"))
+        Assert.Equal({"OFF/ON 86/90 5", "ON/OFF 90/86 6"}, aSeen)
+        Assert.Equal("0|0|SUP|REG§1|2|BRAND|SAUTER§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|1|TERM|TOUCH§8|0|DOC|IO", h.Host.GetValue("GD.MSR.cfg"))
     End Sub
 
     <Fact>
@@ -184,7 +202,7 @@ Public Class MsrTests
                     End Using
                 End Sub)
             Dim bSaved As Boolean = sAnswer = "Yes"
-            Assert.Equal(If(bSaved, "0|1|SUP|POW§4|0|MAT|PLT", "0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|TERM|STD"), h.Host.GetValue("GD.MSR.cfg"))
+            Assert.Equal(If(bSaved, "0|1|SUP|POW§4|0|MAT|PLT§7|0|SPACE|NOSP§8|0|DOC|IO", "0|0|SUP|REG§1|1|BRAND|CAREL§2|2|PROT|BACIP§3|0|AQ|NO§4|0|MAT|PLT§5|0|FAN|BASE§6|1|TERM|TOUCH§8|0|DOC|IO"), h.Host.GetValue("GD.MSR.cfg"))
             Assert.Equal(bSaved, h.Host.CalcFlags.Contains("GD"))
         Next
     End Sub
