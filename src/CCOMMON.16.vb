@@ -158,12 +158,12 @@ Public Function FA_I_OPROFILE(ByVal sParametro) 'L lunghezza K costo materiale N
             Dim MyID As Integer
             Dim vas As Object
             ClasseKs = O.GetValue("SE" & SE(vIndex) & ".OP")
-            vas = Split(vSE, ",", , CompareMethod.Binary)
+            vas = Split(ClasseKs, ",", , CompareMethod.Binary)
             For mySEC As Integer = 0 To UBound(vas)
-                MySC = O.GetValue("SE" & SE(vIndex) & ".OP" & vas(mySEC) & ".OUT.classkz")
+                MySC = O.GetValue("OP" & vas(mySEC) & ".OUT.classkz")
                 vC = False
                 If MySC = "E" Then
-                    MyID = O.ListID("SE" & SE(vIndex) & ".OP" & vas(mySEC) & ".SC", "OUT.ClassKz", "JS")
+                    MyID = O.ListID("OP" & vas(mySEC) & ".SC", "OUT.ClassKz", "JS")
                     If MyID <> 0 Then
                         ' A section of class E counts only when its first JS element is marked
                         ' internal. An ID of 0 means none was found.
@@ -281,7 +281,7 @@ Public Function FA_I_OPROFILE(ByVal sParametro) 'L lunghezza K costo materiale N
             NumDer1 = Fix(DderTET / sf_ml + 0.99999) - 1
             DSur2 = Fix(DlTotal / pf_mr + 0.99999) - 1
             FonSur = NumDer1 * (DderTET - 0.073)
-            FonSur = DSur2 * (DlTotal - 0.073)
+            FonSur += DSur2 * (DlTotal - 0.073)
             If DderTET > DlTotal Then
                 FonNum = FonNum + NumDer1 + DSur2 * (NumDer1 + 1)
             Else
@@ -445,9 +445,8 @@ Public Function FA_I_OPROFILE(ByVal sParametro) 'L lunghezza K costo materiale N
                     PanNum += 1
                     If O.ListTest("UN" & vUN & ".SE" & vSeIndex + 1 & ".SC", "Out.name", "VDRENA") = -1 Then
                         PanPan += 1
-                    End If
-                    ' A section holding both VDRENA and VTS adds two to PanPan.
-                    If O.ListTest("UN" & vUN & ".SE" & vSeIndex + 1 & ".SC", "Out.name", "VTS") = -1 Then
+                        ' A section holding both VDRENA and VTS adds one to PanPan.
+                    ElseIf O.ListTest("UN" & vUN & ".SE" & vSeIndex + 1 & ".SC", "Out.name", "VTS") = -1 Then
                         PanPan += 1
                     End If
                 Next vSeIndex
