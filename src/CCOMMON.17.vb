@@ -247,12 +247,11 @@ Partial Friend Class CCOMMON
                     giunzione = O.GetValue("UN2.se")
                     giunzione_Se = giunzione.Split(",")
 
-                    ' FindIndex gives -1 when "1" is absent, so the first entry is read. If "1" is
-                    ' the last entry, indexing past the end throws, and the Catch returns an empty
-                    ' string.
+                    ' FindIndex gives -1 when "1" is absent. If "1" is absent or is the last
+                    ' entry, successivo stays 0 and an empty string is returned.
                     pos = Array.FindIndex(giunzione_Se, Function(s As String) s = "1")
 
-                    If pos < giunzione_Se.Count Then
+                    If pos >= 0 AndAlso pos < giunzione_Se.Count - 1 Then
                         ' The entry that follows "1" is taken as the section index whose DS
                         ' becomes the next one.
                         corIndex = CInt(giunzione_Se(pos + 1))
