@@ -136,8 +136,8 @@ Partial Friend Class CCOMMON
                                 s_CO_CLASSKZ = O.GetValue("CO" & s_CO & ".OUT.classkz")
                                 Dim i_CO_Depth As Integer = 0
                                 If s_CO_CLASSKZ.Trim = "CH1" Or s_CO_CLASSKZ.Trim = "CK1" Then
-                                    i_CO_Depth = O.ToVal(O.ExecuteString("{MI:ACFIELD;CO" & s_SE & ".AC;OUT.zgrp;HWV;OUT.depth;NF}"))
-                                    If i_Valvola > 0 Then
+                                    i_CO_Depth = O.ToVal(O.ExecuteString("{MI:ACFIELD;CO" & s_CO & ".AC;OUT.zgrp;HWV;OUT.depth;NF}"))
+                                    If i_CO_Depth > 0 Then
                                         If i_Valvola < i_CO_Depth Then i_Valvola = i_CO_Depth
                                         b_ValvolaK = True
                                     End If
