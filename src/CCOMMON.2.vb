@@ -449,7 +449,7 @@ Partial Class CCOMMON
 
 
 
-            Dim conn As New System.Data.OleDb.OleDbConnection(strconn)
+            Using conn As New System.Data.OleDb.OleDbConnection(strconn)
             conn.Open()
             ' Delete followed by insert keeps at most one row per RID. The two steps are not in a
             ' transaction, so if the insert fails the key has no row.
@@ -472,6 +472,7 @@ Partial Class CCOMMON
             cmm.ExecuteNonQuery()
 
             conn.Close()
+            End Using
         Catch ex As Exception
             ' Any error is only shown to the user. The caller still receives True.
             MsgBox(ex.Message)
