@@ -35,7 +35,7 @@ Partial Friend Class CCOMMON
         ' Only four entries are filled (indices 0 to 3), and the loop below reads just those.
         ' The counter is a Double used as an index.
         Dim codici(9) As String
-        Dim quantita(9) As Integer
+        Dim quantita(9) As Double
         Dim matId As Object
         matId = O.GetValue("AC.OUT.matid")
 
@@ -56,9 +56,8 @@ Partial Friend Class CCOMMON
         peso = peso + pesoPezzo
 
         codici(nElementi) = "PRO-P30"
-        ' Quantities are stored as Integer, so the metre length is rounded to the nearest
-        ' whole number. For example, a width of 1000 gives 0.9 × 2 = 1.8, which is stored as
-        ' 2.
+        ' Quantities are stored as Double, so the metre length is kept as computed. For
+        ' example, a width of 1000 gives 0.9 × 2 = 1.8.
         quantita(nElementi) = (larghezza - 100) / 1000 * 2
 
 
@@ -133,7 +132,7 @@ Partial Friend Class CCOMMON
         peso = peso + pesoPezzo
 
         pesoPezzo = superficieEsterna * FA_MATID(matId, 6)
-        prezzo = prezzo + FA_I_MATPR(1, 20) * pesoPezzo
+        prezzo = prezzo + FA_I_MATPR(matId, 6) * pesoPezzo
         peso = peso + pesoPezzo
 
 
@@ -142,20 +141,29 @@ Partial Friend Class CCOMMON
         peso = peso + pesoPezzo
 
 
-        ' The function returns an empty result on the first code whose price lookup fails,
-        ' discarding everything computed so far. It still sets "/OK". This happens whatever
-        ' the command is, because the loop runs before the command is checked.
+        ' For PREZZO or PESO, the function returns an empty result on the first code whose
+        ' price or weight lookup fails. It still sets "/OK". Other commands ignore these
+        ' lookup failures.
         For j = 0 To nElementi - 1
-            Dim kgElemento As Double
+            Dim kgElemento As Double = 0
             If Not O.GetKg(codici(j), kgElemento) Then
+                If comando = "PESO" Then
+                    result = ""
+                    oArg.Command = "/OK"
+                    Return result
+                End If
+                kgElemento = 0
             End If
 
             peso = peso + kgElemento * quantita(j)
             Dim prezzoElemento As Object
             If Not O.GetPrice(codici(j), prezzoElemento) Then
-                result = ""
-                oArg.Command = "/OK"
-                Return result
+                If comando = "PREZZO" Then
+                    result = ""
+                    oArg.Command = "/OK"
+                    Return result
+                End If
+                prezzoElemento = 0
             End If
             prezzo = prezzo + prezzoElemento * quantita(j)
 
