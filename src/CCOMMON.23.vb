@@ -128,7 +128,7 @@ Partial Friend Class CCOMMON
         ' Only ZNP frames take a separate material, RAL9003 when none is given. Other types return
         ' the frame type itself.
         If BBFRAMETYPE = "ZNP" Then
-            If MAB.Length > 0 Then
+            If MAB IsNot Nothing AndAlso MAB.Length > 0 Then
                 FA_MatZoccolo = MAB
             Else
                 FA_MatZoccolo = "RAL9003"
