@@ -32,6 +32,8 @@ Partial Friend Class CCOMMON
 
         If keydoor = 1 Then
             keydoor = True
+        Else
+            keydoor = False
         End If
 
         Dim Handle1 As String = "Maniglia_Singola"
