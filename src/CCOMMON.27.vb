@@ -99,6 +99,7 @@ Partial Class CCOMMON
                             If sResult = "INLETKIT1" Then sResult = "KITVAP3040"
                             If sResult = "INLETKIT2" Then sResult = "1312367AXX"
                             _returnstring_1 = listCabsize(iPos).Split(";")(0)
+                            If _returnstring_1 = "INLETKIT2" Then _returnstring_1 = "1312367AXX"
                             ' Only the four codes below get " 4 m" changed to " 1 m"; every other
                             ' code keeps its description as is.
                             If _returnstring_1 <> "1312360AXX" And _returnstring_1 <> "1312365AXX" And _returnstring_1 <> "1312367AXX" And _returnstring_1 <> "1312368AXX" Then
