@@ -345,10 +345,10 @@ Partial Friend Class CCOMMON
         ' present.
         Dim rif = Split(piano, ",")(2)
         Dim alt As Integer = 0
-        If rif.Substring(0, 1) = "." Then
+        If rif.StartsWith(".") Then
             rif = "0," & rif.Substring(1)
         End If
-        If rif = "" Or rif = 0 Then
+        If rif = "" OrElse (IsNumeric(rif) AndAlso rif = 0) Then
             FA_Piano_Due = 0
         Else
             alt = 0
