@@ -32,8 +32,8 @@ Partial Friend Class CCOMMON
                     SP_EU = SP_EU & StringEx.Split(aArg(12), "=", False)(1).Replace(".", ",") & vbCrLf
                     SP_EU = SP_EU & StringEx.Split(aArg(14), "=", False)(1).Replace(".", ",") & vbCrLf
                     SP_EU = SP_EU & StringEx.Split(aArg(16), "=", False)(1).Replace(".", ",") & vbCrLf
-                    SP_EU = SP_EU & StringEx.Split(aArg(17), "=", False)(1).Replace(".", ",") & vbCrLf
                     SP_EU = SP_EU & StringEx.Split(aArg(18), "=", False)(1).Replace(".", ",") & vbCrLf
+                    SP_EU = SP_EU & StringEx.Split(aArg(20), "=", False)(1).Replace(".", ",") & vbCrLf
                 Case "2" 'Station OUT
                     sTmp = O.GetValue("GD.NRG.dbg")
                     If sTmp.Trim.Length = 0 Then Exit Select
