@@ -321,7 +321,7 @@ Partial Friend Class CCOMMON
 
                 End If
 
-                If Not sTubeMakerCommand.EndsWith("-R-MET") Then
+                If Not sTubeMakerCommand.Contains("-R-MET-") Then
 
                     sTubeMakerCommand = sTubeMakerCommand.Replace("-MET", "-@-MET")
                     vtParValues = Split(sTubeMakerCommand.Trim, "-")
