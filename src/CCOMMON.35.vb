@@ -295,8 +295,8 @@ Partial Friend Class CCOMMON
         Dim kPos As Object
         kType = oArg.Item(1)
         kPos = oArg.Item(2)
-        ' Split of four separators yields five empty slots, so at most five distinct codes can be
-        ' held, at indices 0 to 4.
+        ' Split of four separators yields five empty slots, at indices 0 to 4; the arrays grow
+        ' when more distinct codes appear.
         Dim arr_1 As String() = Split(";;;;", ";")
         ' Counts sit in the same slot as their code in arr_1, in order of first appearance.
         Dim arr_2 As String() = Split(";;;;", ";")
@@ -315,15 +315,18 @@ Partial Friend Class CCOMMON
                 Else
                     Dim tOK = False
                     Dim j As Double
-                    ' The scan runs one slot past the filled ones; that slot is empty and never
-                    ' matches a non-empty code.
-                    For j = 0 To Count
+                    ' The scan covers only the filled slots.
+                    For j = 0 To Count - 1
                         If arr_1(j) = CurrentRecord Then
                             arr_2(j) += 1
                             tOK = True
                         End If
                     Next
                     If tOK = False Then
+                        If Count > UBound(arr_1) Then
+                            ReDim Preserve arr_1(Count)
+                            ReDim Preserve arr_2(Count)
+                        End If
                         arr_1(Count) = CurrentRecord
                         arr_2(Count) = 1
                         Count += 1
