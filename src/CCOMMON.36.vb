@@ -123,8 +123,8 @@ Partial Friend Class CCOMMON
             costoTOT = costoTOT + FA_I_MATPR(MATID, 30) * pesoStaffe
             lunghezzaPz = frmLW
             larghezzaPz = 174
+            costoTOT = costoTOT + FA_I_MATPR(MATID, 30) * (lunghezzaPz / 1000 * larghezzaPz / 1000 * FA_MATID(MATID, 30))
             pesoStaffe = pesoStaffe + lunghezzaPz / 1000 * larghezzaPz / 1000 * FA_MATID(MATID, 30)
-            costoTOT = costoTOT + FA_I_MATPR(MATID, 30) * pesoStaffe
             'tubo
             lunghezzaPz = CDbl(frmLH) + 52
             larghezzaPz = 131
