@@ -252,8 +252,8 @@ Partial Friend Class CCOMMON
         MAT_L = 48.8
         Dim Pesounit As Double = FA_I_MATPR(MAT_W, 999)
         Dim PesoUnit_Matcode_999 As Double = i_MATKG(MAT_W, MAT_L)
-        ' PESO_UNI includes the i_MATKG result even when MAT_GRIDL is 0.
-        PESO_UNI = MAT_GRIDL + PesoUnit_Matcode_999
+        ' PESO_UNI scales the i_MATKG result by MAT_GRIDL, so it is 0 when MAT_GRIDL is 0.
+        PESO_UNI = MAT_GRIDL * PesoUnit_Matcode_999
 
         TOT_WEIGHT = TOT_WEIGHT + (MAT_GRIDL * PesoUnit_Matcode_999 * Pesounit)
 
