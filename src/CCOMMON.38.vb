@@ -176,7 +176,7 @@ Partial Friend Class CCOMMON
         cff_8 = i_MATKG(bspes_multiplo, bspes)
         ' par_buff_pastre holds the area of the last panel assigned, which is the second panel
         ' only when insulated.
-        par_buff_filtro = par_buff_pastre + cff_8
+        par_buff_filtro = par_buff_pastre * cff_8
         par_buff += par_buff_pastre * cff_8 * cff_7
 
         ' The first argument selects the result. Any other value returns "", and the command is
