@@ -85,7 +85,7 @@ Partial Friend Class CCOMMON
         '=== PESO E PREZZO ===========================================================
 
 
-        pesodef = spessore_Ala_inferiore + spessore_Ala_superiore + spessore_Anima + spessore_Schiena + spessore_Supporto + spessore_Piano_superiore
+        pesodef = spessore_Ala_inferiore + spessore_Ala_superiore + spessore_Anima + spessore_Schiena + (spessore_Supporto * 2) + spessore_Piano_superiore
 
         ' The 1.8 surcharge for material 6 applies to the summed price only, after every component
         ' is added; the weight is unaffected.
