@@ -56,7 +56,7 @@ Partial Friend Class CCOMMON
             'Ralla per battente doppio sui LEGNO
             iNumPrsp = 2
         Else
-            If iElmH >= 1550 Then
+            If iElmH >= 1.55 Then
                 iNumPrsp = 1
             Else
                 'Spessore Vetro 3,8 > 155 mq
