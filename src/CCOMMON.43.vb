@@ -88,7 +88,7 @@ Partial Friend Class CCOMMON
         Dim dkl As Object
         If (Rand6 = "4") Or (Rand6 = "5") Or (Rand6 = "C") Then dkl = 1 Else dkl = 0
         ' When the padded roof area is larger than RoofQ, the length is recalculated from RoofQ.
-        If (RoofWidth + 0.1) * (l1 + dku * 0.05 + dkl * 0.05) > RoofQ Then l1 = RoofQ / (RoofWidth - 0.1) - (dku * 0.05) - (dkl * 0.05)
+        If (RoofWidth + 0.1) * (l1 + dku * 0.05 + dkl * 0.05) > RoofQ Then l1 = RoofQ / (RoofWidth + 0.1) - (dku * 0.05) - (dkl * 0.05)
         Dim l2 = RoofWidth * (dku + dkl) + l1 * 2
         Dim flBlech = (((RoofWidth + 0.15) * (dku + dkl) + (l1 + (dku * 0.075) + (dkl * 0.075))) * 2) * 0.125
         Dim DachFl = (flBlech * 0.9)

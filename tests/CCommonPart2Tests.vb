@@ -192,8 +192,8 @@ Public Class CCommonPart2Tests
         h.Host.Values("SE.CO1.OUT.fqtat") = 3.0
         h.Host.Values("SE.CO1.INP.airflow") = "?"
         Assert.Equal(3000.0, h.Run("FA_CorrectFanDataOPandJS", "OP3", "airflow")) ' 9000 of the unit over 3 fans
-        ' A roof larger than RoofQ 3 m² is shortened to 3 / (1.2 - 0.1) m.
+        ' A roof larger than RoofQ 3 m² is shortened to 3 / (1.2 + 0.1) m, so its padded area is 3 m².
         h.Host.Values("DS.OUT.RoofQ") = 3.0
-        Assert.Equal(CStr(Math.Round(1.3 * 3 / 1.1 * 1.1, 2)), h.Run("ROOFDATA", "QM"))
+        Assert.Equal(CStr(Math.Round(3 * 1.1, 2)), h.Run("ROOFDATA", "QM"))
     End Sub
 End Class
