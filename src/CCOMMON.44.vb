@@ -60,7 +60,7 @@ Partial Friend Class CCOMMON
             LenghtDP = ((bb + 100) / 1000 * L / 1000 + (VerPip + 100) / 1000 * L / 1000) * i_MATKG(MATID, 2)
             LenghtDP = LenghtDP * 2
         End If
-        LenghtDP = (L - al + 200) / 1000 * u / 1000 * i_MATKG(MATID, 2)
+        LenghtDP = LenghtDP + (L - al + 200) / 1000 * u / 1000 * i_MATKG(MATID, 2)
 
         ' Damper pipe
         LenHP = v - bb
@@ -91,7 +91,6 @@ Partial Friend Class CCOMMON
                 Else
                     wy = "FORO 40-40-2 V"
                 End If
-                wy = "SH-" & i_MATCOD(MATID) & "-000"
                 If Not O.GetPrice(wy, PS) Then SK_BURNER = "" : oArg.Command = "/OK" : Exit Function
                 pm = pm + PS * ExtLength
             End If
