@@ -51,13 +51,13 @@ Partial Friend Class CCOMMON
         ' 2.448.
         TothVOL = XLEN / 1000 * AreaA / 1000 'GLASS VOLUME
         AweigA = TothVOL * Me.i_MATKG(MATIDd, Tmp)
-        If MATIDs = 1 And (SIZEa > 0.799 Or SIZEb > 0.799) Then
+        If MATIDs = 1 And (SIZEa > 799 Or SIZEb > 799) Then
             CODs = "82002 E30" : LofA = AreaC / 1000 : LofB = 0.9 * AreaC / 1000 : EXECMD = "82005 H30" : THth = 4 : EXEVAL = 0.48
             'regular-a insulation
         ElseIf MATIDs = 1 Then
             CODs = "82001 E20" : LofA = AreaC / 1000 : LofB = 0.6 * AreaC / 1000 : EXECMD = "82004 H20" : THth = 4 : EXEVAL = 0.2
             'regular-a
-        ElseIf MATIDs = 2 And (SIZEa > 0.799 Or SIZEb > 0.799) Then
+        ElseIf MATIDs = 2 And (SIZEa > 799 Or SIZEb > 799) Then
             CODs = "82012 E30I" : LofA = AreaC / 1000 : LofB = 0.9 * AreaC / 1000 : EXECMD = "82014 H30I" : THth = 4 : EXEVAL = 0.48
             'improve-a with insulation
         Else
