@@ -1,7 +1,7 @@
 Partial Friend Class CCOMMON
 
     Public Function SK_FILTERAILSFH(ByVal oArg) As Object
-        Dim iLenR As Integer,  iLenF As Integer,  iLenS As Integer
+        Dim iLenR As Double,  iLenF As Double,  iLenS As Double
         Dim iQtaR As Object,  iQtaF As Object
         dW = O.GetValue("SE.OUT.IntWidth")
         dH = O.GetValue("SE.OUT.IntHeight")

@@ -34,12 +34,12 @@ Public Class CCommonPart2Tests
         h.Run("SK_WSGPRICE", "KG")
         Assert.Equal("9", h.Run("SK_FLEXPARTS", "KG", 1200, 600, 1, 80))
         ' Ready-made frames for two filter stages: 2 of 300 x 300 (302) at 20, 1 of 500 x 300 (305)
-        ' at 30, and 3 kg of rails at 5.
+        ' at 30, and rails at 5 a kg: (85 + 200) x 800 and (190 + 200) x 1000 mm of 0.8 mm sheet.
         For Each kv In {("CO.OUT.FHnd", 2), ("CO.OUT.STP1.Fqta", 2), ("CO.OUT.STP1.SizeFA", 300), ("CO.OUT.STP1.SizeFB", 300),
                         ("CO.OUT.STP2.Fqta", 1), ("CO.OUT.STP2.SizeFA", 500), ("CO.OUT.STP2.SizeFB", 300), ("CO.OUT.STP3.Fqta", 0)}
             h.Host.Values(kv.Item1) = CDbl(kv.Item2)
         Next
-        Assert.Equal("85", h.Run("SK_FILTERAILSFH", "PRS"))
+        Assert.Equal(CStr(Math.Round(20 * 2 + 30 + 5 * (0.285 * 0.8 + 0.39) * Kg1 * 0.8, 2)), h.Run("SK_FILTERAILSFH", "PRS"))
     End Sub
 
     <Fact>
