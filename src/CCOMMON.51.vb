@@ -17,6 +17,7 @@ Partial Friend Class CCOMMON
         'qta telai da mettere appoggiate a terra perpendicolari al flusso
         'Corrections 22.09.2023 | H/L
         iQta = Fix(dH / dL) ' dW === Length
+        If iQta = 0 Then iQta = 1
         ' A leftover of more than half a depth adds one more frame. With dH 2.6 and dL 1 this
         ' gives 2 + 1 = 3; with dH 2.5 the leftover of 0.5 is not more than half, so it stays 2.
         If dH - iQta * dL > dL / 2 Then iQta = iQta + 1
@@ -166,9 +167,9 @@ Partial Friend Class CCOMMON
         ' cost.
         If O.Execute("VFSHEETPAN") = 1 Then
             'boccaporto a parete QUADRATO
-            dQmW = dH / 1000 * dQ / 1000
+            dQmW = dH / 1000 * dW / 1000
             If O.GetValue("SE.OUT.IntHeight") > 1240 Or oArg.Item(1) <> "PRS" Then  'deve essere PRS, spare #3798
-                dQmW = dQmW - iFans * (O.GetValue("SE.CO1.OUT.SizeA") / 1000 * O.GetValue("SE.CO1.OUT.SizeB") / 1000 * O.GetValue("SE.CO1.INP.Fqta"))
+                dQmW = dQmW - iFans * (O.GetValue("SE.CO1.OUT.SizeA") / 1000 * O.GetValue("SE.CO1.OUT.SizeB") / 1000)
             End If
             ' The grille uses its own material (MatID2), not iMat.
             iMatInt = O.ToVal(O.Execute("SEMAT", "MatID2", 0))
