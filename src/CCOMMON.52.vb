@@ -194,7 +194,7 @@ Partial Friend Class CCOMMON
         dX2 = O.ToVal(oArg(2))
         d = 7.4877650000000004 + -1.372062 * dX1 ^ 2
         ' Rounds half away from zero. For example, d * dX2 = -2.5 becomes Fix(3.0) * -1 = -3.
-        d = Fix(Abs(d * dX2) + 0.5) * Sign(d)
+        d = Fix(Abs(d * dX2) + 0.5) * Sign(d * dX2)
         BS = O.ToStr(d)
 
         oArg.Command = "/OK"
