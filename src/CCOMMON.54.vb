@@ -60,7 +60,7 @@ Partial Friend Class CCOMMON
             ' The record holds semicolon-separated values in W;H;D order.
             asValTbl = Split(iInputRec, ";")
         Else
-            asValTbl = Split(";", " ")
+            asValTbl = Split(";;", ";")
         End If
 
 
