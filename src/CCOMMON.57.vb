@@ -221,7 +221,7 @@ Partial Class CCOMMON
             dW = .GetValue("SE.OUT.IntWidth")
             dH = .GetValue("SE.OUT.IntHeight")
             dELpt = .GetValue("CO.OUT.PtuK")
-            dL = .GetValue("SE.OUT.IntWidth")
+            dL = .GetValue("SE.OUT.IntLength")
             iMat = i_MATID()
             iFMode = .GetValue("GD.DES.fmode")
             ' This is Sqrt(2)·PtuK, the diagonal of a square with side PtuK. For PtuK = 600 it is
