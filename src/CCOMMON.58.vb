@@ -50,11 +50,12 @@ Partial Friend Class CCOMMON
                 intLen = O.GetValue("UN.SE+" & idx & ".OUT.IntLength")
                 If O.GetValue("SC" & scId & ".INP.WoDrn") = 0 Then
                     If res <> "" Then res = res & ";"
-                    ' startPos is never advanced, so every joined position is measured from the
-                    ' first section's IntLength. For example, lengths of 1000 then 600 give
+                    ' startPos is the summed IntLength of the sections before this one. For
+                    ' example, lengths of 1000 then 600 give
                     ' "950;1300".
                     res = res & O.ToStr(startPos + intLen / 2)
                 End If
+                startPos = startPos + intLen
                 nxtJoin = O.GetValue("SC" & scId & ".INP.JoinNxt")
                 idx = idx + 1
             Else
