@@ -48,7 +48,7 @@ Partial Class CCOMMON
             Else
                 ' This branch is reached only when FA_MezzoTrasporto returned an error string,
                 ' since it otherwise always yields CAMION or CONTAINER.
-                sRet = "Err_FA_MaxDimMezzoTrasporto_" & "Mezzo_trasporto_non_trovato"
+                sRet = "ERR_FA_MaxDimMezzoTrasporto_" & "Mezzo_trasporto_non_trovato"
             End If
 
             Return sRet
@@ -124,6 +124,7 @@ Partial Class CCOMMON
 
         content = O.GetResourceFileFromMemory("NuovaRegolazione.xlsx")
         If Not oXls.OpenSheetFromMem(content, "options", False) Then
+            Return False
         End If
         oXls.Cell("A1") = 1
         oXls.Cell("A2") = 2
@@ -211,6 +212,7 @@ Partial Class CCOMMON
         frmComm.ShowDialog()
         ' Recalculation is flagged only when the dialog reports it is needed.
         If frmComm.toRecalculate = True Then O.SetCalcFlagToCalc("GD")
+        frmComm.Dispose()
 
     End Function
 
@@ -310,7 +312,7 @@ Partial Class CCOMMON
             ' end of the section.
             If sco < ((scw / 2) + 27) Or sco > (sezlunga - (scw / 2) - 27) Then check = True
             minX = sco - ((scw / 2) + 27)
-            maxX = minX + (scw + 27)
+            maxX = sco + ((scw / 2) + 27)
         End If
         ' A section side of 0 means it is not set. The default side then comes from the air
         ' direction, and a nonzero asideop swaps it. b3 marks a panel on that default side. If the
@@ -572,7 +574,7 @@ Partial Class CCOMMON
         Dim isThere As Boolean = True
         Dim vartoCalc As Integer = O.ExecuteString("{MI:GETACTID;AC}")
         If vartoCalc = -1 Then
-            Return ErrorToString()
+            Return vartoCalc
         End If
         If vartoCalc > 75 Then
             ' Ids above 75 are folded into the 75 to 149 range. Example: 160 Mod 75 + 75 gives 85.
