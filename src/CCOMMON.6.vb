@@ -208,7 +208,9 @@ Partial Friend Class CCOMMON
 
                         If actMicro_ID <> 0 Then
                             O.Scrp.ACRemove("AC" & actMicro_ID)
-                            O.Scrp.ACAdd("RT" & RTID(i), ListDat.AC_Eigenschaften_IDS.Mikr_in_Wand_integr, 1, "MICROW")
+                            If actMicro_WID = 0 Then
+                                O.Scrp.ACAdd("RT" & RTID(i), ListDat.AC_Eigenschaften_IDS.Mikr_in_Wand_integr, 1, "MICROW")
+                            End If
                         End If
                     End If
                 End If
