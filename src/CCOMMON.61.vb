@@ -14,7 +14,7 @@ Partial Friend Class CCOMMON
         ' unit needs at least six dash-separated parts; modelN is the sixth.
         modelN = StringEx.Split(unit, "-", False)(5)
         ' The second comma part is preferred when present; the first is used otherwise.
-        If StringEx.Split(AC_Model, ",", False)(1) = "" Then
+        If Not AC_Model.Contains(",") OrElse StringEx.Split(AC_Model, ",", False)(1) = "" Then
             AC_Model = StringEx.Split(AC_Model, ",", False)(0)
         Else
             AC_Model = StringEx.Split(AC_Model, ",", False)(1).Trim
