@@ -468,6 +468,7 @@ Partial Friend Class CCOMMON
         End If
 
         For Each strPna In arSplitPna
+            If strPna = "" Then Continue For
 
             valPna = O.GetValue(strPna)
             ' Each entry is expected as "object.group.field". Fewer than three dot parts make the
