@@ -46,11 +46,10 @@ Partial Class CCOMMON
                 ' se la serie successiva è VF o VR
                 bScartaUnita = True
                 If strIdUnSE = "VF" Then
-                    Dim strNumCo As String = O.GetValue("UN.SE+1.CO")
+                    Dim strNumCo As String = Split(O.GetValue("UN.SE+1.CO"), ",")(0)
                     Dim _Valore As Boolean = False
-                    ' Only the first character of the component number is used, so "12" is read as
-                    ' CO1. An empty value throws on the index.
-                    _Valore = O.ExecuteString("{MI:LISTTEST;CO" & strNumCo(0) & ".ac;OUT.textext;INLETVF}") '   M:FA_VALUECO;41.2;coparamtoget2 se torna 1 --> c'è inlet guard
+                    ' UN.SE+1.CO lists the section's components ("12,13"); the first is tested.
+                    _Valore = O.ExecuteString("{MI:LISTTEST;CO" & strNumCo & ".ac;OUT.textext;INLETVF}") '   M:FA_VALUECO;41.2;coparamtoget2 se torna 1 --> c'è inlet guard
                     bIsInletVf = _Valore
                 End If
 
