@@ -130,7 +130,7 @@ Partial Friend Class CCOMMON
             End If
 
             'Lato DX
-            tot_Limit = (pay * SpaceMinBetweenCold * 2) + (pay * dLcl) + (pay * SpaceMin * (dLcl - 1))
+            tot_Limit = (sfanBetweenCold * SpaceMinBetweenCold * 2) + (sfanBetweenCold * dLcl) + (sfanBetweenCold * SpaceMin * (dLcl - 1))
             If check = "YES" Then
                 If hCst <= tot_Limit Then
                     check = "NO"
@@ -168,7 +168,7 @@ Partial Friend Class CCOMMON
             End If
 
             'Lato DX
-            tot_Limit = (pay * SpaceMinBetweenCold * 2) + (pay * dLcl) + (pay * SpaceMin * (dLcl - 1))
+            tot_Limit = (sfanBetweenCold * SpaceMinBetweenCold * 2) + (sfanBetweenCold * dLcl) + (sfanBetweenCold * SpaceMin * (dLcl - 1))
             If check = "YES" Then
                 If hCst <= tot_Limit Then
                     check = "NO"
