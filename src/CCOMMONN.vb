@@ -216,7 +216,7 @@ Partial Friend Class CCOMMON
                             'BSK-YSK
                             If (CDbl(AirDir) = 1 And byopst = 0 And Rside = 0) Or (CDbl(AirDir) = 2 And byopst = 1 And Rside = 0) Or (byopst = 0 And Rside = 1) Or (byopst = 1 And Rside = 2) Then
                                 RecIN = Replace(RecIN, "BSK", "XSK")
-                            ElseIf (CDbl(AirDir) = 1 And byopst = 1 And Rside = 0) Or (CDbl(AirDir) = 2 And byopst = 0 And Rside = 0) Or (byopst = 0 And Rside = 2) Or (byopst = 1 And Rside = 2) Then
+                            ElseIf (CDbl(AirDir) = 1 And byopst = 1 And Rside = 0) Or (CDbl(AirDir) = 2 And byopst = 0 And Rside = 0) Or (byopst = 0 And Rside = 2) Or (byopst = 1 And Rside = 1) Then
                                 RecIN = Replace(RecIN, "XSK", "BSK")
                             End If
                         End If
@@ -225,7 +225,7 @@ Partial Friend Class CCOMMON
                             'USK-VSK
                             If (CDbl(AirDir) = 1 And byopst = 0 And Rside = 0) Or (CDbl(AirDir) = 2 And byopst = 1 And Rside = 0) Or (byopst = 0 And Rside = 1) Or (byopst = 1 And Rside = 2) Then
                                 RecIN = Replace(RecIN, "USK", "ZSK")
-                            ElseIf (CDbl(AirDir) = 1 And byopst = 1 And Rside = 0) Or (CDbl(AirDir) = 2 And byopst = 0 And Rside = 0) Or (byopst = 0 And Rside = 2) Or (byopst = 1 And Rside = 2) Then
+                            ElseIf (CDbl(AirDir) = 1 And byopst = 1 And Rside = 0) Or (CDbl(AirDir) = 2 And byopst = 0 And Rside = 0) Or (byopst = 0 And Rside = 2) Or (byopst = 1 And Rside = 1) Then
                                 RecIN = Replace(RecIN, "ZSK", "USK")
                             End If
                             ' This runs after the USK/ZSK swap and only for byopst 2, which none
