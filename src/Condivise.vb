@@ -83,7 +83,7 @@ Public Class Condivise
             dRet = X10 * dS ^ 10 + X9 * dS ^ 9 + X8 * dS ^ 8 + X7 * dS ^ 7 + X6 * dS ^ 6 + X5 * dS ^ 5 + X4 * dS ^ 4 + X3 * dS ^ 3 + X2 * dS ^ 2 + X1 * dS + B
             dRet = dRet + 50
             ' The doubling applies after the 50 has been added.
-            If Dw >= 4460 Or Dh > 2170 Then
+            If Dw > 4460 Or Dh > 2170 Then
                 dRet *= 2
             End If
             dRet = CInt(dRet)
