@@ -171,9 +171,9 @@ Partial Public Class formReg
         [iS].CellIndex(arrayOld.Count + 5, 2) = "dimension"
         [iS].CellIndex(arrayOld.Count + 5, 3) = "H:" & O.GetValue("GD.MSR.elpheight") & " L:" & O.GetValue("GD.MSR.elpwidth") & " P:" & O.GetValue("GD.MSR.elpdepth")
 
-        ' When SaveSheet returns False, the method stops before CloseSheet and before opening the
+        ' When SaveSheet returns False, the sheet is closed and the method stops before opening the
         ' file.
-        If Not [iS].SaveSheet() Then MsgBox("Chiudi il file Excel prima del confronto", vbInformation, "MSR") : Exit Sub
+        If Not [iS].SaveSheet() Then MsgBox("Chiudi il file Excel prima del confronto", vbInformation, "MSR") : [iS].CloseSheet() : Exit Sub
         [iS].CloseSheet()
 
         '24)Investire l’utente della possibilità di confrontare la configurazione definitiva (a 
@@ -273,11 +273,11 @@ Partial Public Class formReg
 
         [iS].OpenSheet("C:\Temp\Aqe_" & myDate & "_" & cProject & "_" & MSR.sVersion & ".xlsm", "QuestionsAnswer")
         Dim sRESULT = O.GetValue("GD.MSR.opts")
-        If sRESULT = "" Then MsgBox("MSR NOT EXIST") : Exit Sub
+        If sRESULT = "" Then MsgBox("MSR NOT EXIST") : [iS].CloseSheet() : Exit Sub
 
         Dim rigaQA As Integer = 3
         Dim Tsplit() As String = Split(sRESULT, "§")
-        For i As Integer = 1 To Tsplit.Length - 1
+        For i As Integer = 1 To Tsplit.Length - 2
             Dim Tsplit_f() As String = Split(Tsplit(i), "|")
             ' Each "§" record is split on "|": field 3 is "T" for a question or "O" for an option,
             ' field 4 is 1 for a chosen option, and field 7 is the text. The loop stops once i + 1
@@ -411,7 +411,7 @@ Partial Public Class formReg
 
     Private Sub txtBoxManPriceLeave(sender As Object, e As EventArgs) Handles txtBoxManPrice.Leave
         Dim c As Integer = 0
-        If txtBoxManPrice.Text = "" Or txtBoxManPrice.Text = String.Empty Then MsgBox("Write correct price") : Exit Sub
+        If txtBoxManPrice.Text = "" Or txtBoxManPrice.Text = String.Empty Or Not IsNumeric(txtBoxManPrice.Text) Then MsgBox("Write correct price") : Exit Sub
         c = CInt(txtBoxManPrice.Text)
         ' Prices below 245 are raised to 245 before being stored, so an entry of 100 is saved as
         ' 245.
