@@ -211,7 +211,7 @@ Partial Public Class MyMSR
                         newActuator.ActuatorSetNumber(numbSondaQ)
                         newActuator.ActuatorSetPositionOnCO(3) 'Alla ripresa di canale
 
-                        newActuator.AddActiveIO("Sonda Co2 da CaAmbientenale")
+                        newActuator.AddActiveIO("Sonda Co2 in Ambiente")
                         newActuator.AddActiveIO("Sonda VOC da Ambiente")
 
                         Me.PID.Item(Me.PID.Count - 1).AddActuator(newActuator)
