@@ -208,7 +208,6 @@ Partial Public Class MyMSR
             Code &= GetDirectCode("", _pSection, "SondeTrasduttori", 1, "Sonda temperatura a filo", -1, "", True, "value")
             myQE.AddActiveIO("AI", "Sonda Antigelo Recuperatore")
             pump = New Actuator
-            numbSondaT += 1
             pump.ActuatorSetType("SondaAntigeloRec")
             pump.ActuatorSetPositionOnCO(1)
             pump.ActuatorSetUN(2)
@@ -237,6 +236,7 @@ Partial Public Class MyMSR
             Dim i As Integer
             For i = 0 To _pSection.components.Count - 1
                 Dim pcomp As String = _pSection.ComponentAt(i)
+                If pcomp <> "CRT" And pcomp <> "CRTCF" Then Continue For
 
                 Dim ncomp As Integer = _pSection.NumberOfComponentAt(i)
                 If pcomp = "CRT" Or pcomp = "CRTCF" Then
@@ -333,9 +333,8 @@ Partial Public Class MyMSR
                 Code &= gc
                 myQE.AddCodeOutput(aux)
                 myQE.AddCodeOutput(gc)
-                ' The loop body runs only once, for the first component, so devrc, the cabling
-                ' codes and the actuator come from that component alone; if it is not CRT or
-                ' CRTCF, devrc stays empty and the fixed-speed branch is taken.
+                ' The loop body runs only once, for the first CRT or CRTCF component, so devrc,
+                ' the cabling codes and the actuator come from that component alone.
                 Exit For
             Next
 
