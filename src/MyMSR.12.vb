@@ -201,7 +201,7 @@ Partial Public Class MyMSR
                     Dim UVdescr2 As String = ""
                     Dim UVdescr3 As String = ""
                     If desploc2 <> "" Then UVdescr2 = desploc2
-                    If desploc2 <> "" Then UVdescr3 = desploc3
+                    If desploc3 <> "" Then UVdescr3 = desploc3
                     Dim UVCDescTot As String
                     UVCDescTot = UVdescr
                     If UVdescr2 <> "" Then UVCDescTot = UVCDescTot & " + " & UVdescr2
