@@ -155,8 +155,8 @@ Partial Public Class MyMSR
                     ' name part before the first "+". Quotes are doubled for the SQL literal. If
                     ' no row matches, the current stays 0.
                     If fTempIam = 0 Then
-                        cTempElementName = O.GetValue("CO" & nComp & ".OUT.name").Split("+")(0)
-                        Dim cQuery As String = "select top 1 DbfA from tblStmHum WHERE DbfName like '" & cTempElementName.Replace("'", "''") & "%'"
+                        Dim cLookupName As String = O.GetValue("CO" & nComp & ".OUT.name").Split("+")(0)
+                        Dim cQuery As String = "select top 1 DbfA from tblStmHum WHERE DbfName like '" & cLookupName.Replace("'", "''") & "%'"
                         Dim tbl As Object = O.Mkr.OpenRs(cQuery, True)
 
                         If tbl.EOF = True Then
