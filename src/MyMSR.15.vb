@@ -18,8 +18,8 @@ Partial Public Class MyMSR
             boolAirNLO = True
         End If
 
-        ' Never cleared inside the loop, so once any damper in the section has Apos 0, every later
-        ' damper in the same section is treated as Apos 0 for the kit codes.
+        ' Cleared on every pass of the loop, so each damper is judged on its own Apos for the kit
+        ' codes.
         Dim boolDefZeroAposCFModu As Boolean = False
 
         Dim numberOfSection As Integer = _pSection.numberSection
@@ -58,6 +58,7 @@ Partial Public Class MyMSR
             jsRitornoMolla = 0
             boolServoFound = False
             boolInternational = False
+            boolDefZeroAposCFModu = False
 
             indexCF = _pSection.NumberOfComponentAt(i)
             strCF = _pSection.ComponentAt(i)
@@ -476,9 +477,9 @@ Partial Public Class MyMSR
                         End If
                 End Select
                 If Not firstCompOfTypeSection Then
-                    ' Keyed on the fail-safe option flags alone, not on CFPresent, so it runs for
-                    ' whatever damper type reaches this point while those flags are active.
-                    If xActivateFields("bOnOffConMollaFailSafe") Or xActivateFields("bOnOffSenzaMollaFailSafe") Then
+                    ' Runs only for fail-safe dampers (CFPresent 6) while the fail-safe option
+                    ' flags are active.
+                    If CFPresent = 6 AndAlso (xActivateFields("bOnOffConMollaFailSafe") Or xActivateFields("bOnOffSenzaMollaFailSafe")) Then
                         ' Second fail-safe actuator on the opposite side (-2), taking two numbers
                         ' ahead of serro. With numbServomotori at 5, serro2 gets 6 and 7 and serro
                         ' gets 8 and 9.
@@ -494,12 +495,12 @@ Partial Public Class MyMSR
                         ' entry by now.
                         PID(PID.Count() - 1).AddActuator(serro2)
                     End If
-                    ' serro takes the next number. Under the fail-safe options it also takes a
-                    ' second number.
+                    ' serro takes the next number. A fail-safe damper under the fail-safe options
+                    ' also takes a second number.
                     numbServomotori += 1
                     serro.ActuatorSetNumber(numbServomotori)
 
-                    If xActivateFields("bOnOffConMollaFailSafe") Or xActivateFields("bOnOffSenzaMollaFailSafe") Then
+                    If CFPresent = 6 AndAlso (xActivateFields("bOnOffConMollaFailSafe") Or xActivateFields("bOnOffSenzaMollaFailSafe")) Then
                         numbServomotori += 1
                         serro.ActuatorSetNumber2(numbServomotori)
                     End If
