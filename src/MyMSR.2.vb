@@ -50,9 +50,9 @@ Partial Public Class MyMSR
         Next
 
         ' Dropping one character removes the trailing "§". With no answered active question the
-        ' length is -1 and Substring throws ArgumentOutOfRangeException.
-        lenCfg = cfgString.Length - 1
-        lenCurrCfg = currCfgString.Length - 1
+        ' length is held at 0 and both strings stay empty.
+        lenCfg = Math.Max(cfgString.Length - 1, 0)
+        lenCurrCfg = Math.Max(currCfgString.Length - 1, 0)
         currMsgs = StringEx.RemoveRight(currMsgs, 1)
 
         T1 = cfgString.Substring(0, lenCfg)
@@ -554,7 +554,7 @@ Partial Public Class MyMSR
 
         ' Sets some options.
         OpenFileDialog1.DefaultExt = "txt"
-        OpenFileDialog1.InitialDirectory = "C:\users\%userprofile%\Desktop"
+        OpenFileDialog1.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
         OpenFileDialog1.Filter = "All files|*.*|Text files|*.txt"
         OpenFileDialog1.Title = "Select file"
 
