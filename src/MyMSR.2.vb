@@ -325,7 +325,7 @@ Partial Public Class MyMSR
 
             ' A trailing "1111" flags a manual price, e.g. "4801111" gives 480 and enables
             ' bManPriceQE; a bare "1111" only enables the field.
-            If StringEx.Right(currentQEPrice, 4) = 1111 Then
+            If StringEx.Right(currentQEPrice, 4) = "1111" Then
                 xActivateFields("bManPriceQE") = True
                 currentQEPrice = StringEx.RemoveRight(currentQEPrice, 4)
 
