@@ -25,10 +25,9 @@ Partial Public Class MyMSR
             Dim xCurrRow As String() = New String() {"", ""}
 
             Dim xPrev As String() = Split(myMSRArr(i), "|")
-            ' One-record lookahead. The check at the end of the loop stops before i + 1 passes the
-            ' last index. With 5 elements (0..4), i runs 1, 2, 3 and the last record is only ever
-            ' read here.
-            Dim xNext As String() = Split(myMSRArr(i + 1), "|")
+            ' One-record lookahead. For the last record there is no next one, so an empty row
+            ' stands in for it. With 5 elements (0..4), i runs 1, 2, 3, 4.
+            Dim xNext As String() = If(i + 1 < myMSRArr.Length, Split(myMSRArr(i + 1), "|"), New String() {"", "", "", ""})
 
             If xSaltaPrimo = True Then
                 ' A header counts only when an option row follows it directly and field 7 is
@@ -56,11 +55,11 @@ Partial Public Class MyMSR
                 End If
             End If
 
-            If i + 1 = myMSRArr.Length - 1 Then Exit For
+            If i = myMSRArr.Length - 1 Then Exit For
         Next
 
-        ' Reads only the first five pairs, so xRows must hold at least five entries.
-        For j As Integer = 0 To 4
+        ' Reads at most the first five pairs.
+        For j As Integer = 0 To Math.Min(4, xRows.Count - 1)
 
             Dim xLastAnswerId As String = xRows(j)(1)
 
