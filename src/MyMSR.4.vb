@@ -325,7 +325,9 @@ Partial Public Class MyMSR
                                 uhXsection.ElectricalPanel = True
                             End If
 
-
+                            If sct(0).Contains("Bypass") Then
+                                countDamperBypass += 1
+                            End If
                             uhXsection.Add(sct)
                         End If
                     Next
@@ -361,7 +363,8 @@ Partial Public Class MyMSR
             'If the fan is present on the second flow, and there is only one branch
             'The  PTD and /or RT, are considered at the end of flow 2
             If Not fanSeConrelative = -1 And flowDoublevSe.Length = 1 Then
-                Dim reversedUTA As ArrayList = UTA
+                Dim reversedUTA As ArrayList = CType(UTA.Clone(), ArrayList)
+                reversedUTA.Reverse()
                 For Each uhObject As xSection In reversedUTA
                     Select Case uhObject.name
                         Case "PTD", "PTDF", "RT", "RTCF"
