@@ -88,7 +88,10 @@ Partial Public Class MyMSR
                         Else
 
                             '20211122 issue 165165  se la ba dopo lo SATURAZIONE è antigelo, non fare break nel loop  
-                            If O.GetValue("HDR.SLC.slcid") = 10000 And xs.antiFreezeRecBa And xActivateFields("bFirstBaFunctionFreeze") Then Continue For
+                            If O.GetValue("HDR.SLC.slcid") = 10000 And xs.antiFreezeRecBa And xActivateFields("bFirstBaFunctionFreeze") Then
+                                i = i + 1
+                                Continue For
+                            End If
 
 
                             ' Coils that reach here are numbered in scan order from n = 1, while a
