@@ -64,7 +64,7 @@ Partial Public Class MyMSR
                 Next
             End If
         Next
-        xstr = xstr.Substring(0, xstr.Length - 2)
+        xstr = xstr.Substring(0, xstr.Length - If(xstr.EndsWith("|§", StringComparison.Ordinal), 2, 1))
         O.SetValue("GD.MSR.opts") = xstr
 
     End Sub
