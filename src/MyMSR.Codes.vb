@@ -363,8 +363,8 @@ Partial Public Class MyMSR
                                 QECode = QECode & GetDirectCode("PosInvNelQe", _sect, "QE", 1, , -1, , False)
                                 myQE.AddAccessories("Posizionamento Inverter\s all'interno del Quadro Elettrico")
                             End If
+                            nInvertor = nInvertor + 1
                         End If
-                        nInvertor = nInvertor + 1
                     Next
                 End If
             Next
