@@ -3,7 +3,7 @@
 ''' list, and the lists are only ever appended to.
 ''' </summary>
 Public Class Parts
-    Public Property AllParts As ArrayList
+    Public Property AllParts As ArrayList = New ArrayList
     Public Property ValvoleBatterie As ArrayList = New ArrayList
     Public Property ServoComandiSerrande As ArrayList = New ArrayList
     Public Property RaccordiTubazioniIdrauliche As ArrayList = New ArrayList
@@ -65,7 +65,7 @@ Public Class Parts
                     part.pText(2) = CStr(x1.CellIndex(row, 66)) ' tipologia componente
                     part.pText(3) = CStr(x1.CellIndex(row, 69)) ' tipologia componente
                     part.pText(4) = CStr(x1.CellIndex(row, 70)) ' funzionalità prodotto
-                    part.pText(4) = CStr(x1.CellIndex(row, 71)) ' tipologia cablaggio
+                    part.pText(5) = CStr(x1.CellIndex(row, 71)) ' tipologia cablaggio
 
                     ' informazioni specializzate del componente di qualsiasi tipo - riempita a mano nel file fonte oppure compilata nel codice centrale
                     If x1.CellIndex(row, 7) <> Nothing Then part.pInfo = CStr(x1.CellIndex(row, 7))
@@ -120,6 +120,7 @@ Public Class Parts
                     If x1.CellIndex(row, 55) <> Nothing Then part.codiceInterruttoreAux = CStr(x1.CellIndex(row, 55))
                     If x1.CellIndex(row, 61) <> Nothing Then part.elementoInCampo = CBool(x1.CellIndex(row, 61))
 
+                    AllParts.Add(part)
                     ' aggiungi il record della riga che hai letto al file xls alla collection di questa classe, cioè all'arraylist di questa classe
                     Select Case i
 
