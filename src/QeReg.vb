@@ -652,7 +652,7 @@ Public Class QeReg
         ' its line break. A boxCost of 800 gives "BoxEuro: 720", which is 12 characters; a
         ' four-digit scaled amount needs 13. The count assumes the amount has no decimals and
         ' exactly that digit count.
-        If boxCost >= 1000 Then
+        If boxCost * priceCoefficient >= 1000 Then
             previewComponent = previewComponent.Remove(0, 13)
         Else
             previewComponent = previewComponent.Remove(0, 12)
@@ -835,9 +835,12 @@ Public Class QeReg
 
             End If
         Next
+        If contWidth > widthQE Then
+            widthQE = contWidth
+        End If
 
         ' Example: two non-GD20 inverters, each 300 wide and 500 high. contWidth reaches exactly
-        ' 1000 with no wrap and contHeight is 700, so widthQE stays at this floor of 400 and
+        ' 1000 with no wrap and contHeight is 700, so widthQE becomes 1000 and
         ' heightQE becomes 100 + 400 + 700 = 1200.
         If widthQE < 400 Then
             widthQE = 400
@@ -1183,6 +1186,7 @@ Public Class QeReg
                 If contByPass = 1 Then
                     ChangebyPass = True
                     activeListDO.Remove(DoActiveSplit)
+                    contDo -= 1
                     If DoActiveSplit.Contains(EndingTextSON) Then
                         If DoActiveSplit.Contains("R/M") Then
                             activeListDO.Add("NO-Serrande (Nr 2) O/F ByPass R/M" & EndingTextSON)
@@ -1272,6 +1276,8 @@ Public Class QeReg
         SerrandaEspulsione = String.Empty
         SerrandaEsternaServoCom = False
         SerrandaEspulsioneServoCom = False
+        SerrandaEsternaRM = False
+        SerrandaEspulsioneRM = False
         For contAO As Int32 = 0 To activeListAO.Count - 1
             DoActiveSplit = activeListAO(contAO)
             If DoActiveSplit.Contains("Espulsione") Then
@@ -1567,6 +1573,7 @@ Public Class QeReg
         ' written.
         If cXls.SaveSheetAs("C:\Temp\Aqe_" & timeStr & "_" & _nOrder & "_" & sVersion & ".xlsm", -1) = False Then
             MsgBox("Chiudi il file Excel prima di salvare")
+            cXls.CloseSheet()
         Else
 
             cXls.CloseSheet()
