@@ -66,8 +66,8 @@ Partial Public Class formReg
     Private Sub picResize_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseDown
         If (e.Button = System.Windows.Forms.MouseButtons.Left) Then
             GripDrag = True
-            InitialSizeX = (Form.ActiveForm.Location.X)
-            InitialSizeY = (Form.ActiveForm.Location.Y)
+            InitialSizeX = (Form.ActiveForm.Width)
+            InitialSizeY = (Form.ActiveForm.Height)
             ' Cursor.Hide is counted by Windows, so it must be matched by the Cursor.Show in
             ' picResize_MouseUp.
             System.Windows.Forms.Cursor.Hide()
@@ -90,9 +90,11 @@ Partial Public Class formReg
     End Sub
 
     Private Sub picResize_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseUp
-        ' Always clears the drag and shows the cursor again, whichever button was released.
+        ' Always clears the drag, and shows the cursor again only when a drag had hidden it.
+        If GripDrag Then
+            System.Windows.Forms.Cursor.Show()
+        End If
         GripDrag = False
-        System.Windows.Forms.Cursor.Show()
         Me.Cursor = Cursors.Default
         backPanel.Focus()
     End Sub
