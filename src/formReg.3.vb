@@ -625,7 +625,7 @@ Partial Public Class formReg
         If Not okWrite Then
             Exit Sub
         End If
-        If O.GetValue("GD.MSR.calc") <> 2 And O.GetValue("GD.MSR.valid") <> 1 Then
+        If O.GetValue("GD.MSR.calc") <> 2 Or O.GetValue("GD.MSR.valid") <> 1 Then
             ' Only user levels 0 and 1 get the override. Answering Yes sets calc to 2, valid to 1,
             ' and the bypass name that ControlDataItsOk accepts despite a critical error.
             If userLevel = 0 Or userLevel = 1 Then
