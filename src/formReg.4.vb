@@ -424,6 +424,7 @@ Partial Public Class formReg
         ' False overwrites the file on each export. If there is no MSR string, the file is left
         ' empty.
         fileWriter = My.Computer.FileSystem.OpenTextFileWriter(filePath, False)
+        Try
         Dim firstTime As Boolean = True
         Dim domanda As String = String.Empty
 
@@ -440,7 +441,7 @@ Partial Public Class formReg
             ' field 3 is the record type, field 4 the selection flag and field 7 the text.
             splitted = Split(msrString, "§")
 
-            For i = 1 To splitted.Length - 1
+            For i = 1 To splitted.Length - 2
 
                 splitOne = Split(splitted(i), "|")
                 splitTwo = Split(splitted(i + 1), "|")
@@ -483,6 +484,9 @@ Partial Public Class formReg
             backPanel.Focus()
 
         End If
+        Finally
+            fileWriter.Close()
+        End Try
     End Sub
 
     Public Sub SetUserLevel()
