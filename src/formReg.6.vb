@@ -80,9 +80,9 @@ Partial Public Class formReg
                 End If
             Else                     ' verso il basso
 
-                ' 47 is the highest answer TabIndex and acts as the upper bound, so the loop keeps
+                ' 48 is one past the highest answer TabIndex and acts as the upper bound, so the loop keeps
                 ' the nearest visible button below the last answer.
-                firstCand = 47
+                firstCand = 48
                 For Each x As Control In backPanel.Controls       'verifica tutte le risposte posizionate più in basso
                     If x.GetType().ToString = "MagicUI.MagicControl.MagicRadioButton" Then
                         Dim MIB As MagicUI.MagicControl.MagicRadioButton = DirectCast(x, MagicUI.MagicControl.MagicRadioButton)
@@ -127,15 +127,15 @@ Partial Public Class formReg
                 ' Reselecting the active language returns here before the full refresh and before
                 ' the configuration is marked not saved.
                 If SistemaAircalc.idLanguage = 0 Then Exit Sub
-                languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconItalian.png")
+                SetLanguageIcon("C:\configurator\aircalc2\DAT10041\RES\MSR\iconItalian.png")
                 SistemaAircalc.idLanguage = 0
             Case Is = "English"
                 If SistemaAircalc.idLanguage = 1 Then Exit Sub
-                languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconEnglish.png")
+                SetLanguageIcon("C:\configurator\aircalc2\DAT10041\RES\MSR\iconEnglish.png")
                 SistemaAircalc.idLanguage = 1
             Case Is = "French"
                 If SistemaAircalc.idLanguage = 3 Then Exit Sub
-                languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconFrance.png")
+                SetLanguageIcon("C:\configurator\aircalc2\DAT10041\RES\MSR\iconFrance.png")
                 SistemaAircalc.idLanguage = 3
         End Select
         ' This must run after idLanguage is updated, because the button texts and sizes are chosen
@@ -150,6 +150,12 @@ Partial Public Class formReg
         ' A language switch marks the configuration as not saved.
         changeStatus(1)
         backPanel.Focus()
+    End Sub
+
+    Private Sub SetLanguageIcon(_path As String)
+        Dim oldImage As Image = languageIcon.Image
+        languageIcon.Image = Image.FromFile(_path)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
 
