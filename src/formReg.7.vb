@@ -89,7 +89,7 @@ Partial Public Class formReg
             Dim myPrice As String = O.GetValue("GD.MSR.price")
             ' With no GD.MSR.keys, a price ending in "1111" marks a manual price: "25001111" gives
             ' "2500". If nothing is left, the existing manualPrice stays.
-            If myPrice.Right(4) = 1111 Then
+            If myPrice.Right(4) = "1111" Then
                 xActivateFields("bManPriceQE") = True
                 myPrice = myPrice.RemoveRight(4)
                 If myPrice <> "" Then MSR.myQE.manualPrice = myPrice
