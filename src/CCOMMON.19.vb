@@ -97,10 +97,10 @@ Partial Friend Class CCOMMON
                 dLunPaso = Split(sPassaggioPerLapolizza, ",", , CompareMethod.Binary)(2)
                 ' A value starting with "." gets a leading "0," so that CInt, which parses with
                 ' the current culture, reads it as a fraction. CInt then rounds to a whole number.
-                If dLunPaso.Substring(0, 1) = "." Then
+                If dLunPaso.StartsWith(".") Then
                     dLunPaso = "0," & dLunPaso.Substring(1)
                 End If
-                Dim dLun As Integer = CInt(dLunPaso)
+                Dim dLun As Integer = If(IsNumeric(dLunPaso), CInt(dLunPaso), 0)
 
                 If dLun > 300 Then
                     FA_PianoDue = True
