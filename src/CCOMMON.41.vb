@@ -95,7 +95,7 @@ Partial Class CCOMMON
                         If iH <> 0 Then
                             ' Uses the third comma-separated field of SE.CAD.npoint. Fewer than
                             ' three fields throws here.
-                            repoly1 = Split(O.GetValue("SE.CAD.npoint").ToString(), ",")(2)
+                            repoly1 = O.ToVal(Split(O.GetValue("SE.CAD.npoint").ToString(), ",")(2))
                             If repoly1 > 300 Then IsBigOpening = True
                             ' On PTD/RTC walls in fmode 3, RePos "23" or "13" also marks a big
                             ' opening. On other walls, any BFRAMEB accessory group clears the
