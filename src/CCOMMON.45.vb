@@ -94,7 +94,7 @@ Partial Friend Class CCOMMON
         Dim MATIDd, tickn, BrMtot As Object
         Dim IScommand As Object
         Dim SIZEa, SIZEb As Object
-        Dim TS, BL, BH, HInt, BA, BB, Mcod, MOTcode As Object
+        Dim TS, BL, BH, BA, BB, Mcod, MOTcode As Object
         Dim XLEN, RoomSize, CADCE As Object
 
         MATIDd = Me.i_MATID
@@ -160,13 +160,13 @@ Partial Friend Class CCOMMON
         Dim ColPanelArea As Double = 0
         If O.Execute("VRSHEETPAN") = 1 Then
             'Sheet A
-            ColPanelArea = ((SIZEb / 1000 * HInt) / 1000)
+            ColPanelArea = ((SIZEb / 1000 * SIZEa) / 1000)
 
             ' In price mode the bed sheet is deducted only above an internal height of 1240;
             ' weight mode always deducts it.
             If O.GetValue("SE.OUT.IntHeight") > 1240 Or oArg.Item(1) <> "PRS" Then
                 'Deduct BedSheet Metarial Weight
-                ColPanelArea -= (tickn * (((O.GetValue("SE.CO1.OUT.SizeA") / 1000) * O.GetValue("SE.CO1.OUT.SizeB") / 1000) * O.GetValue("SE.CO1.INP.Fqta")))
+                ColPanelArea -= (tickn * ((O.GetValue("SE.CO1.OUT.SizeA") / 1000) * O.GetValue("SE.CO1.OUT.SizeB") / 1000))
             End If
 
             ' RoomSize is a second material ID, used for both the panel weight and its price code.
