@@ -473,8 +473,12 @@ Partial Public Class formReg
                         fileWriter.WriteLine("")
                     End If
                 End If
-                ' The loop reads element i + 1, so it stops once that is the last element.
-                If i + 1 = splitted.Length - 1 Then Exit For
+                ' The loop reads element i + 1, so it stops once that is the last element; a
+                ' chosen option there is the last answer.
+                If i + 1 = splitted.Length - 1 Then
+                    If Not firstTime AndAlso splitOne(3) <> "T" AndAlso splitTwo(3) = "O" AndAlso splitTwo(4) = 1 Then fileWriter.WriteLine("RISPOSTA:    " & splitTwo(7))
+                    Exit For
+                End If
             Next
             fileWriter.WriteLine("")
             fileWriter.Close()
