@@ -114,6 +114,38 @@ Public Class CCommonPart1Tests
         Assert.Equal("G-ZSK-1", h.Run("FA_ReplaceREC", "G-USK-1"))
         h.Host.Functions("SEAIRDIR") = 2.0
         Assert.Equal("G-USK-1", h.Run("FA_ReplaceREC", "G-USK-1"))
+        ' Bypass and outlet both on side 1 turn the code back: ZSK into USK and, with bypass 1, XSK into BSK.
+        h.Host.Values("CO.INP.byopst") = "1" : h.Host.Values("SE.INP.rside") = "1"
+        Assert.Equal("G-USK-1", h.Run("FA_ReplaceREC", "G-ZSK-1"))
+        h.Host.Values("CO.INP.withby") = "1"
+        Assert.Equal("G-BSK-1", h.Run("FA_ReplaceREC", "G-XSK-1"))
+    End Sub
+
+    <Fact>
+    Public Sub TechnicalRoomPricesItsProfilesByTheirLength()
+        Dim h = Host()
+        h.Host.Values("AC.OUT.matid") = 1.0
+        h.Host.Tables("tblMat").Rows.Add(101.0, 0.0, 0.0, "Wool", "LR")
+        For Each r As DataRow In h.Host.Tables("tblMat").Rows
+            r("MatKg") = 0.0
+        Next
+        h.Host.Prices("PRO-P30") = 10
+        h.Host.Prices("Angolo_VT") = 1
+        ' The sheets weigh nothing here: 4 corners at 1, profiles 0.6 x 2 + 1.78 x 2 + 0.45 x 4 = 6.56 m at 10.
+        Assert.Equal(69.6, CDbl(h.Run("FA_Vano_Tecnico", "PREZZO", "700x500x2000")), 6)
+    End Sub
+
+    <Fact>
+    Public Sub PlanePointWithoutAHeightIsNoSecondFloor()
+        Dim h = Host()
+        h.Host.Values("SE.CAD.npoint") = "0,0,"
+        Using oBoxes As New MessageBoxAnswer("OK")
+            Assert.Equal(0, h.Run("FA_Piano_Due"))
+            Assert.Equal(False, h.Run("FA_PianoDue", "SE"))
+            Assert.Equal(0, oBoxes.Count) ' no "Error on execute macro"
+        End Using
+        h.Host.Values("SE.CAD.npoint") = "0,0,350"
+        Assert.Equal(1, h.Run("FA_Piano_Due"))
     End Sub
 
     <Fact>

@@ -21,6 +21,11 @@ Public Class CCommonPart2Tests
         ' frame 560 x 460 of 2.5 mm, the flange 1000 x 800 less 500 x 500 of 1.4 mm.
         Dim dKgR As Double = (1.496 * 0.124 * 2 + 0.908 * 0.085 * 2 + 0.56 * 0.46) * Kg1 * 2.5 + (0.8 - 0.25) * Kg1 * 1.4
         Assert.Equal(Math.Round(dKgR * Pr1, 2), CDbl(h.Run("FA_Vent_Radiale", "PREZZO")), 6)
+        ' Motor frame type 0: brackets 500 and 400 x 174 of 3 mm, a tube (500 + 52) x 131 of 1 mm three times.
+        h.Host.Values("CO.CAD.hmottyp") = 0.0
+        Dim dKg0 As Double = (1.496 * 0.124 * 2 + 0.908 * 0.085 * 2) * Kg1 * 2.5 + (0.5 + 0.4) * 0.174 * Kg1 * 3 +
+                             0.552 * 0.131 * 3 * Kg1 + (0.8 - 0.25) * Kg1 * 1.4
+        Assert.Equal(Math.Round(dKg0 * Pr1, 2), CDbl(h.Run("FA_Vent_Radiale", "PREZZO")), 6)
         h.Host.Values("CO.INP.fsdesign") = 1.0
         Assert.Equal(109.0, CDbl(h.Run("FA_Vent_PF", "TIMEA")))
     End Sub
@@ -130,6 +135,14 @@ Public Class CCommonPart2Tests
         h.Host.Values("UN.SE-1.OUT.classkz") = "L"
         h.Host.Values("UN.SE-2.OUT.classkz") = "VF"
         Assert.Equal(7, h.Run("FA_PTS_AfterFan", "value"))
+        ' The VF section after this one has the components 12 and 13; 12 has the inlet guard.
+        h.Host.Values("RT.OUT.revid") = 0.0
+        h.Host.Values("UN.SE+1.OUT.classkz") = "VF"
+        h.Host.Values("UN.SE+1.CO") = "12,13"
+        Dim oAc As New DataTable("CO12.ac")
+        oAc.Columns.Add("ID", GetType(Integer)) : oAc.Columns.Add("OUT.textext") : oAc.Rows.Add(1, "INLETVF")
+        h.Host.Tables("CO12.ac") = oAc
+        Assert.Equal("1;4", h.Run("FA_PTS_BeforeFan", "value"))
         ' Fan 900 Pa less 200 - 150 + 80 of the filter and 100 of the fan section, limit 1200.
         Assert.Equal(670, h.Run("FA_ControlDBLimit", "V"))
         Assert.Equal(0, h.Run("FA_ControlDBLimit", "T"))
@@ -183,6 +196,42 @@ Public Class CCommonPart2Tests
         Assert.Equal("Fast", h.Run("FA_UserCompany")) ' user 7 of level 8
         Assert.False(h.Run("IsInternalUser"))
         Assert.True(h.Run("db2reg"))
+    End Sub
+
+    <Fact>
+    Public Sub DuctUnder800TakesTheUninsulatedCodesAndGrillesDeductTheFans()
+        Dim h = Host()
+        For Each kv In {("SC.OUT.Width", 400), ("SC.OUT.Height", 300), ("SC.INP.Depth", 200), ("SE.CO1.CAD.ConV3", 100), ("GD.CT.Thick", 50)}
+            h.Host.Values(kv.Item1) = CDbl(kv.Item2)
+        Next
+        ' 0.35 x 1.44 m of 0.6 mm material 2, flange 20: 0.6 x 1.4 + 0.2.
+        Assert.Equal(CStr(Math.Round(0.35 * 1.44 * Kg2 * 0.6 + 0.6 * 1.4 + 0.2)), h.Run("SK_DUCTFORFAN", "KG"))
+        h.Host.Functions("VFSHEETPAN") = 1.0
+        For Each kv In {("SE.CO1.CAD.Mount", 1), ("SE.CO1.CAD.sdbshei", 100), ("SE.CO1.CAD.bfrmhei", 40),
+                        ("SE.CO1.OUT.SizeA", 300), ("SE.CO1.OUT.SizeB", 300), ("SE.CO1.INP.Fqta", 2)}
+            h.Host.Values(kv.Item1) = CDbl(kv.Item2)
+        Next
+        ' 1000 x 800 less 2 openings of 300 x 300, 2 mm of material 1; the price deducts nothing up to 1240.
+        Assert.Equal(CStr(Math.Round((0.8 - 2 * 0.09) * Kg1 * 2)), h.Run("SK_PLUGFANFIXINGPARTS", "KG"))
+        Assert.Equal(CStr(Math.Round(0.8 * Kg1 * 2 * 5, 2)), h.Run("SK_PLUGFANFIXINGPARTS", "PRS"))
+    End Sub
+
+    <Fact>
+    Public Sub MissingRowsAndASixthDamperCodeGiveNoError()
+        Dim h = Host()
+        h.Host.Values("UN1.US.UnitID") = 6.0 ' no row in tblUnitC05
+        h.Host.Functions("GETACTID;AC") = -1.0
+        Dim aCodes() As String = {"A", "B", "C", "D", "E", "A"}
+        For i As Integer = 0 To aCodes.Length - 1
+            h.Host.Values("CO.OUT.SWD" & (i + 1) & ".code") = aCodes(i)
+        Next
+        Using oBoxes As New MessageBoxAnswer("OK")
+            Assert.Equal("0", h.Run("DGKData", "D"))
+            Assert.Equal(-1, h.Run("NumbAssForMSR"))
+            Assert.Equal("2", CStr(h.Run("FA_Ammortizzatore", "N", 0)))
+            Assert.Equal("E", h.Run("FA_Ammortizzatore", "C", 4))
+            Assert.Equal(0, oBoxes.Count) ' no "Error on execute macro"
+        End Using
     End Sub
 
     <Fact>

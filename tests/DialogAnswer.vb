@@ -47,3 +47,28 @@ Friend Module FormControls
         Return CType(oForm.Controls.Find(sName, True)(0), T)
     End Function
 End Module
+
+''' <summary>Clicks a button ("Yes", "No", "OK") of each message box that shows while it runs, and counts them.</summary>
+Friend Class MessageBoxAnswer
+    Implements IDisposable
+    Private ReadOnly mTimer As New Timer With {.Interval = 100}
+    Public Count As Integer
+
+    Public Sub New(ByVal sButton As String)
+        AddHandler mTimer.Tick,
+            Sub()
+                For Each oBox As Form In Application.OpenForms.Cast(Of Form).ToArray
+                    Dim oButton As Button = oBox.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = sButton)
+                    If oBox.GetType.Name.Contains("MessageBox") AndAlso oButton IsNot Nothing Then
+                        Count += 1
+                        oButton.PerformClick()
+                    End If
+                Next
+            End Sub
+        mTimer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mTimer.Dispose()
+    End Sub
+End Class

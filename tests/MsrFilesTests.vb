@@ -119,6 +119,24 @@ Public Class MsrFilesTests
     End Sub
 
     <Fact>
+    Public Sub PreviousConfigurationOfASingleRecord()
+        Dim sData As String = Path.Combine(Path.GetTempPath, "msr-one.txt")
+        File.WriteAllLines(sData, File.ReadAllLines(HostRun.DataPath("msr.txt")).Select(Function(l) If(l.StartsWith("GD.MSR.opts = "), "GD.MSR.opts = ""ID;S|Srt;I|Ref;S|Tp;S|Sel;I|Qta;D|Meh;S|Txt;S|Inf;S|LKey;S§|1|GD|T|0|||ID0000: Tipo di fornitura|""", l)))
+        Dim sFile As String = Path.Combine(Root, "C:\configurator\aircalc2\DAT10041\RES\MSR\QuestionsAnswered.txt")
+        File.Delete(sFile)
+        Dim oError As Exception = Nothing
+        OpenMsr(Sub(oForm)
+                    Try
+                        Click(oForm, "btnPreviousConfig")
+                    Catch ex As Exception
+                        oError = ex
+                    End Try
+                End Sub, sData)
+        Assert.Null(oError)
+        Assert.Equal({""}, File.ReadAllLines(sFile))
+    End Sub
+
+    <Fact>
     Public Sub ResetStartsAFreshConfiguration()
         Dim sPrice As String = Nothing, iProtocol As Integer = -1
         Dim h As HostRun = OpenMsr(
@@ -147,4 +165,30 @@ Public Class MsrFilesTests
         Assert.Equal({0, 1, 1, 1, 3, 1, 1, -1, 0}, aAnswers)
         Assert.Equal("0|0|SUP|REG§1|1|BRAND|CAREL§2|1|PROT|MBTCP§3|1|AQ|QCO2§4|3|MAT|MEC§5|1|FAN|CAF§6|1|TERM|TOUCH§8|0|DOC|IO", h.Host.GetValue("GD.MSR.cfg"))
     End Sub
+
+    <Fact>
+    Public Sub RecoverTakesAShortRg2ConfigurationAndItsLastRecord()
+        Dim aAnswers() As Integer = Nothing, iTerminal As Integer = -1
+        ' Three old questions only: fewer than five chosen options.
+        OpenMsr(Sub(oForm)
+                    Click(oForm, "btnRecover")
+                    aAnswers = Enumerable.Range(0, 3).Select(Function(q) oForm.MSR.WhichAnswerChecked(q)).ToArray
+                End Sub, Rg2Cut("Id0003-Opz3|11|GD|O|0|0|||"))
+        Assert.Equal({0, 1, 1}, aAnswers)
+        ' The options end on the terminal's chosen option (Id0007-Opz2, the touch terminal).
+        OpenMsr(Sub(oForm)
+                    Click(oForm, "btnRecover")
+                    iTerminal = oForm.MSR.WhichAnswerChecked(6)
+                End Sub, Rg2Cut("Id0007-Opz2|27|GD|O|1|0|||"))
+        Assert.Equal(1, iTerminal)
+    End Sub
+
+    ''' <summary>msr.txt's RG2 block with its options cut after the record that ends with the text.</summary>
+    Private Shared Function Rg2Cut(ByVal sLast As String) As String
+        Dim sData As String = Path.Combine(Path.GetTempPath, "msr-rg2-cut.txt")
+        Dim sText As String = File.ReadAllText(HostRun.DataPath("msr.txt")).Replace(vbLf & "#RG2 ", vbLf)
+        Dim iCut As Integer = sText.IndexOf(sLast, sText.LastIndexOf("GD.MSR.opts = ")) + sLast.Length
+        File.WriteAllText(sData, sText.Substring(0, iCut) & """" & sText.Substring(sText.IndexOf(vbLf, iCut)))
+        Return sData
+    End Function
 End Class

@@ -14,24 +14,6 @@ Public Class MsrTests
         Next
     End Sub
 
-    ''' <summary>Clicks a button of the next message box ("Yes", "No") once it shows.</summary>
-    Private Shared Function AnswerMessageBox(ByVal sButton As String) As Timer
-        Dim oTimer As New Timer With {.Interval = 100}
-        AddHandler oTimer.Tick,
-            Sub()
-                For Each oBox As Form In Application.OpenForms
-                    Dim oButton As Button = oBox.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = sButton)
-                    If oBox.GetType.Name.Contains("MessageBox") AndAlso oButton IsNot Nothing Then
-                        oTimer.Stop()
-                        oButton.PerformClick()
-                        Return
-                    End If
-                Next
-            End Sub
-        oTimer.Start()
-        Return oTimer
-    End Function
-
     ''' <summary>The question shown and its checked answer.</summary>
     Private Shared Function Shown(ByVal oForm As Form) As String
         Dim oAnswer As RadioButton = Find(Of Control)(oForm, "backPanel").Controls.OfType(Of RadioButton).FirstOrDefault(Function(r) r.Checked)
@@ -161,7 +143,7 @@ Public Class MsrTests
                 Find(Of Control)(oForm, "languageComboBox").Controls.OfType(Of ComboBox).First.SelectedItem = "English"
                 Key(oForm, Keys.E, Keys.Up)
                 aSeen.Add(Shown(oForm) & "|" & oError.Visible)
-                Using AnswerMessageBox("No")
+                Using New MessageBoxAnswer("No")
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
@@ -183,7 +165,7 @@ Public Class MsrTests
                 ' The Carel avatar switches back: the protocol question returns.
                 Raise(Find(Of Control)(oForm, "checkBoxCarel"), "OnClick", EventArgs.Empty)
                 aSeen.Add(oShow())
-                Using AnswerMessageBox("No")
+                Using New MessageBoxAnswer("No")
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
@@ -192,12 +174,40 @@ Public Class MsrTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyPriceOpensTheDialog()
+        Dim aQuestions As New List(Of String)
+        ' With and without a previous selection.
+        For Each sCfg As String In {"", Nothing}
+            OpenMsr(Sub(oForm)
+                        aQuestions.Add(Find(Of Label)(oForm, "labelQ").Text)
+                        Find(Of Button)(oForm, "btnExit").PerformClick()
+                    End Sub,
+                    Sub(h)
+                        h.Host.Values("GD.MSR.price") = ""
+                        If sCfg IsNot Nothing Then h.Host.Values("GD.MSR.cfg") = sCfg
+                    End Sub)
+        Next
+        Assert.Equal({"ID0000: Tipo di fornitura", "ID0000: Tipo di fornitura"}, aQuestions)
+    End Sub
+
+    <Fact>
+    Public Sub PanelIsWideEnoughForItsLastRowOfInverters()
+        Environment.CurrentDirectory = MsrDialog.Root
+        Dim qe As New SELLENIX.QeReg
+        qe.ResetQE()
+        ' One GD20 inverter 900 x 100: 1000 wide with its margin, in one row.
+        qe.invertersDimensions.Add(New String() {"900", "100", "GD20"})
+        qe.ControlSizeNew()
+        Assert.Equal("H1200L1100P250", qe.dimensionBox)
+    End Sub
+
+    <Fact>
     Public Sub ExitAsksToSaveAChangedSelection()
         For Each sAnswer As String In {"No", "Yes"}
             Dim h As HostRun = OpenMsr(
                 Sub(oForm)
                     Find(Of RadioButton)(oForm, "radioBtn1").PerformClick()
-                    Using AnswerMessageBox(sAnswer)
+                    Using New MessageBoxAnswer(sAnswer)
                         Find(Of Button)(oForm, "btnExit").PerformClick()
                     End Using
                 End Sub)
@@ -222,7 +232,7 @@ Public Class MsrTests
                 Raise(oSwitch, "OnClick", EventArgs.Empty)
                 aSeen.Add(oBox.Visible & " " & CStr(oForm.O.GetValue("GD.MSR.price")))
                 Raise(oSwitch, "OnClick", EventArgs.Empty)
-                Using AnswerMessageBox("No")
+                Using New MessageBoxAnswer("No")
                     Find(Of Button)(oForm, "btnExit").PerformClick()
                 End Using
             End Sub)
