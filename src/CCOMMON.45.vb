@@ -51,13 +51,13 @@ Partial Friend Class CCOMMON
         ' 2.448.
         TothVOL = XLEN / 1000 * AreaA / 1000 'GLASS VOLUME
         AweigA = TothVOL * Me.i_MATKG(MATIDd, Tmp)
-        If MATIDs = 1 And (SIZEa > 0.799 Or SIZEb > 0.799) Then
+        If MATIDs = 1 And (SIZEa > 799 Or SIZEb > 799) Then
             CODs = "82002 E30" : LofA = AreaC / 1000 : LofB = 0.9 * AreaC / 1000 : EXECMD = "82005 H30" : THth = 4 : EXEVAL = 0.48
             'regular-a insulation
         ElseIf MATIDs = 1 Then
             CODs = "82001 E20" : LofA = AreaC / 1000 : LofB = 0.6 * AreaC / 1000 : EXECMD = "82004 H20" : THth = 4 : EXEVAL = 0.2
             'regular-a
-        ElseIf MATIDs = 2 And (SIZEa > 0.799 Or SIZEb > 0.799) Then
+        ElseIf MATIDs = 2 And (SIZEa > 799 Or SIZEb > 799) Then
             CODs = "82012 E30I" : LofA = AreaC / 1000 : LofB = 0.9 * AreaC / 1000 : EXECMD = "82014 H30I" : THth = 4 : EXEVAL = 0.48
             'improve-a with insulation
         Else
@@ -94,7 +94,7 @@ Partial Friend Class CCOMMON
         Dim MATIDd, tickn, BrMtot As Object
         Dim IScommand As Object
         Dim SIZEa, SIZEb As Object
-        Dim TS, BL, BH, HInt, BA, BB, Mcod, MOTcode As Object
+        Dim TS, BL, BH, BA, BB, Mcod, MOTcode As Object
         Dim XLEN, RoomSize, CADCE As Object
 
         MATIDd = Me.i_MATID
@@ -160,13 +160,13 @@ Partial Friend Class CCOMMON
         Dim ColPanelArea As Double = 0
         If O.Execute("VRSHEETPAN") = 1 Then
             'Sheet A
-            ColPanelArea = ((SIZEb / 1000 * HInt) / 1000)
+            ColPanelArea = ((SIZEb / 1000 * SIZEa) / 1000)
 
             ' In price mode the bed sheet is deducted only above an internal height of 1240;
             ' weight mode always deducts it.
             If O.GetValue("SE.OUT.IntHeight") > 1240 Or oArg.Item(1) <> "PRS" Then
                 'Deduct BedSheet Metarial Weight
-                ColPanelArea -= (tickn * (((O.GetValue("SE.CO1.OUT.SizeA") / 1000) * O.GetValue("SE.CO1.OUT.SizeB") / 1000) * O.GetValue("SE.CO1.INP.Fqta")))
+                ColPanelArea -= (tickn * ((O.GetValue("SE.CO1.OUT.SizeA") / 1000) * O.GetValue("SE.CO1.OUT.SizeB") / 1000))
             End If
 
             ' RoomSize is a second material ID, used for both the panel weight and its price code.

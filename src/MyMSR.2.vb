@@ -50,9 +50,9 @@ Partial Public Class MyMSR
         Next
 
         ' Dropping one character removes the trailing "§". With no answered active question the
-        ' length is -1 and Substring throws ArgumentOutOfRangeException.
-        lenCfg = cfgString.Length - 1
-        lenCurrCfg = currCfgString.Length - 1
+        ' length is held at 0 and both strings stay empty.
+        lenCfg = Math.Max(cfgString.Length - 1, 0)
+        lenCurrCfg = Math.Max(currCfgString.Length - 1, 0)
         currMsgs = StringEx.RemoveRight(currMsgs, 1)
 
         T1 = cfgString.Substring(0, lenCfg)
@@ -325,7 +325,7 @@ Partial Public Class MyMSR
 
             ' A trailing "1111" flags a manual price, e.g. "4801111" gives 480 and enables
             ' bManPriceQE; a bare "1111" only enables the field.
-            If StringEx.Right(currentQEPrice, 4) = 1111 Then
+            If StringEx.Right(currentQEPrice, 4) = "1111" Then
                 xActivateFields("bManPriceQE") = True
                 currentQEPrice = StringEx.RemoveRight(currentQEPrice, 4)
 
@@ -554,7 +554,7 @@ Partial Public Class MyMSR
 
         ' Sets some options.
         OpenFileDialog1.DefaultExt = "txt"
-        OpenFileDialog1.InitialDirectory = "C:\users\%userprofile%\Desktop"
+        OpenFileDialog1.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
         OpenFileDialog1.Filter = "All files|*.*|Text files|*.txt"
         OpenFileDialog1.Title = "Select file"
 

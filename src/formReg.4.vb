@@ -424,6 +424,7 @@ Partial Public Class formReg
         ' False overwrites the file on each export. If there is no MSR string, the file is left
         ' empty.
         fileWriter = My.Computer.FileSystem.OpenTextFileWriter(filePath, False)
+        Try
         Dim firstTime As Boolean = True
         Dim domanda As String = String.Empty
 
@@ -440,7 +441,7 @@ Partial Public Class formReg
             ' field 3 is the record type, field 4 the selection flag and field 7 the text.
             splitted = Split(msrString, "§")
 
-            For i = 1 To splitted.Length - 1
+            For i = 1 To splitted.Length - 2
 
                 splitOne = Split(splitted(i), "|")
                 splitTwo = Split(splitted(i + 1), "|")
@@ -472,8 +473,12 @@ Partial Public Class formReg
                         fileWriter.WriteLine("")
                     End If
                 End If
-                ' The loop reads element i + 1, so it stops once that is the last element.
-                If i + 1 = splitted.Length - 1 Then Exit For
+                ' The loop reads element i + 1, so it stops once that is the last element; a
+                ' chosen option there is the last answer.
+                If i + 1 = splitted.Length - 1 Then
+                    If Not firstTime AndAlso splitOne(3) <> "T" AndAlso splitTwo(3) = "O" AndAlso splitTwo(4) = 1 Then fileWriter.WriteLine("RISPOSTA:    " & splitTwo(7))
+                    Exit For
+                End If
             Next
             fileWriter.WriteLine("")
             fileWriter.Close()
@@ -483,6 +488,9 @@ Partial Public Class formReg
             backPanel.Focus()
 
         End If
+        Finally
+            fileWriter.Close()
+        End Try
     End Sub
 
     Public Sub SetUserLevel()
