@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' CCOMMON.2-32, CCOMMON.11.VB and CCOMMONN.vb: one test per purpose group, run through
+''' CCOMMON part 1 (casing, coils, transport, humidifiers, dampers, recuperator codes): one test per purpose group, run through
 ''' CMain.Execute on data/ccommon1.txt (the host example's data).
 ''' </summary>
 Public Class CCommonPart1Tests

@@ -1,4 +1,4 @@
-''' <summary>The CCOMMON commands of CCOMMON.33-64, run through Execute on data/ccommon2.txt.</summary>
+''' <summary>The CCOMMON commands of part 2 (component costs, SK_ part weights, panels, profiles, openings, MSR and QE checks), run through Execute on data/ccommon2.txt.</summary>
 Public Class CCommonPart2Tests
     ' Material 1 (the section's) weighs 7.85 kg per m² and mm and costs 2.5 a kg; material 2 weighs 8.
     Private Const Kg1 As Double = 7.85, Pr1 As Double = 2.5, Kg2 As Double = 8
