@@ -466,7 +466,7 @@ Partial Friend Class CCOMMON
         Dim seid As Integer = O.GetValue("SC" & sID & ".PID")
         Dim seSysSc As String = O.GetValue("SE" & seid & ".OUT.ClassKz")
         Dim drp As Integer = O.GetValue("SC" & sID & ".INP.drpid")
-        Dim hoicon As Integer = O.GetValue("SE" & seid & ".OUT.intheight")
+        Dim iIntHeight As Integer = O.GetValue("SE" & seid & ".OUT.intheight")
 
 
         If seSysSc = "WTK" Or seSysSc = "ERC" Then
@@ -478,7 +478,7 @@ Partial Friend Class CCOMMON
             End If
             ' Offset is the section's inner height minus the coil height. For example, 1000 - 1005
             ' = -5 flags the coil here.
-            Offset = hoicon - Gen_Wert_Front
+            Offset = iIntHeight - Gen_Wert_Front
             If Offset < 0 Then
                 ' Only the first CO listed for the section is flagged.
                 Dim coV As Integer = Val(Split(O.GetValue("SE" & seid & ".CO"), ",")(0))

@@ -52,7 +52,7 @@ Partial Friend Class CCOMMON
         Dim unmatcate As String : unmatcate = ""
         Dim matretine As String : matretine = ""
         Dim ispareti As Boolean : ispareti = False
-        Dim PesoCorizzante As Double : PesoCorizzante = 0
+        Dim PrezzoTotale As Double : PrezzoTotale = 0
         Dim TimeFai As Boolean : TimeFai = False
 
         Dim ncolx As Integer : ncolx = 1
@@ -127,10 +127,10 @@ Partial Friend Class CCOMMON
         PesoCestello = SupCestello * PesoMq
 
         If fintw > 1600 Then
-            PesoCorizzante = PesoCorizzante + FA_I_MATPR(filterid, 20) * PesoCestello
+            PrezzoTotale = PrezzoTotale + FA_I_MATPR(filterid, 20) * PesoCestello
 
         Else
-            PesoCorizzante = PesoCorizzante + FA_I_MATPR(filterid, 15) * PesoCestello
+            PrezzoTotale = PrezzoTotale + FA_I_MATPR(filterid, 15) * PesoCestello
 
         End If
 
@@ -147,9 +147,9 @@ Partial Friend Class CCOMMON
         PesoSupCat = SupSupCat * PesoMq
 
         If fintw > 1600 Then
-            PesoCorizzante = PesoCorizzante + FA_I_MATPR(filterid, 20) * PesoSupCat
+            PrezzoTotale = PrezzoTotale + FA_I_MATPR(filterid, 20) * PesoSupCat
         Else
-            PesoCorizzante = PesoCorizzante + FA_I_MATPR(filterid, 15) * PesoSupCat
+            PrezzoTotale = PrezzoTotale + FA_I_MATPR(filterid, 15) * PesoSupCat
         End If
 
         '-------------------------------------------------------------------------
@@ -161,7 +161,7 @@ Partial Friend Class CCOMMON
             ' Otherwise PesoInfCat stays 0.
             PesoInfCat = geometriaEFF * FA_MATID(filterid, 10)
 
-            PesoCorizzante = PesoCorizzante + FA_I_MATPR(filterid, 10) * PesoInfCat
+            PrezzoTotale = PrezzoTotale + FA_I_MATPR(filterid, 10) * PesoInfCat
         End If
 
         '21 - Griglie anteriori e posteriore Colossalis 25% SuS
@@ -172,16 +172,16 @@ Partial Friend Class CCOMMON
             ' is added, and five rows give 2. For example, finth = 2000 gives 1.996 * 164 / 1000 =
             ' 0.327 before the material factor.
             PesoRetina = ((((geoaux / 1000) * ColossalisKgmq) / 1000) * FA_MATID(filterid, 20) * Fix((ncoly - 1) / 2))
-            PesoCorizzante = PesoCorizzante + FA_I_MATPR(filterid, 20) * PesoRetina
+            PrezzoTotale = PrezzoTotale + FA_I_MATPR(filterid, 20) * PesoRetina
         End If
 
         Dim Q_alluminio As Double
 
         '--------------------------
         If oArg.Item(1) = "PREZZO" Then
-            ' PesoCorizzante has accumulated material price times component weight across every
+            ' PrezzoTotale has accumulated material price times component weight across every
             ' section above.
-            sFATASCHE = Me.O.ToRound(PesoCorizzante, 2, 0.5)
+            sFATASCHE = Me.O.ToRound(PrezzoTotale, 2, 0.5)
 
         ElseIf oArg.Item(1) = "TIMEA" Then
             If ispareti Then

@@ -190,9 +190,9 @@ Partial Friend Class CCOMMON
         Dim bHeight As Object
         Dim bPiece As Double = 0
         Dim bWeight As Double = 0
-        Dim bPrice As Double = 0
+        Dim bFacesKg As Double = 0
         Dim mType As Object
-        Dim bPrice5696 As Double
+        Dim bTotalPrice As Double
 
         cWidth = O.GetValue("CO.CAD.widtht")
         cHeight = O.GetValue("CO.CAD.heightt")
@@ -210,17 +210,16 @@ Partial Friend Class CCOMMON
         Dim kMatid As Integer = 102
 
         ' Two faces of the panel.
-        bPrice = 2 * bPiece * FA_MATID(mType, 20)
-        bPrice5696 += bPrice * FA_I_MATPR(mType, 20)
+        bFacesKg = 2 * bPiece * FA_MATID(mType, 20)
+        bTotalPrice += bFacesKg * FA_I_MATPR(mType, 20)
 
-        bPrice5696 += bWeight * FA_I_MATPR(kMatid, 999)
+        bTotalPrice += bWeight * FA_I_MATPR(kMatid, 999)
         ' A fixed 100 is added to every burner price.
-        bPrice5696 += 100
+        bTotalPrice += 100
 
         ' Only PREZZO assigns a result; TIMEA, TIMEL and other requests leave oRet unset.
         If (oArg.Item(1) = "PREZZO") Then
-            bPrice5696 = bPrice5696
-            oRet = O.ToRound(bPrice5696, 2, 0.5)
+            oRet = O.ToRound(bTotalPrice, 2, 0.5)
         Else
             If oArg.Item(1) = "TIMEA" Then
             ElseIf oArg.Item(1) = "TIMEL" Then

@@ -234,7 +234,7 @@ mgn:
     ''' </summary>
     Public Function GDCorrectMD(ByVal oArg As Object)
 
-        Dim sHdsma As Boolean = False
+        Dim bMatid7Switched As Boolean = False
         Dim sSapMD As Boolean = False
 
         Dim activeUser As String = O.GetValue("HDR.USR.usrid")
@@ -256,7 +256,7 @@ mgn:
             ' Users 90001 and 90002 keep material 102.
             If activeUser <> "90001" And activeUser <> "90002" Then
                 O.SetValue("GD.CQ.matid7") = 104
-                sHdsma = True
+                bMatid7Switched = True
             End If
         End If
 
@@ -351,7 +351,7 @@ mgn:
             O.SetCalcFlagToCalc("GD", 0)
         End If
         oArg.Command = "/OK"
-        GDCorrectMD = sHdsma
+        GDCorrectMD = bMatid7Switched
     End Function
 #End Region
 

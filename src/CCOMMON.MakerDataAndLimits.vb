@@ -66,7 +66,7 @@ Partial Friend Class CCOMMON
         Dim lTmp As Integer = 0
         Dim lDbMax As Integer = 0
         Dim lWert As Integer = 0
-        Dim sAbsencheinMode As String = String.Empty
+        Dim sCoCode As String = String.Empty
         Dim iFabId As Integer = 0
         Dim iAcDb As Integer = 0
         Dim boolMech As Boolean = False
@@ -113,11 +113,11 @@ Partial Friend Class CCOMMON
         iFabId = O.GetValue("CO.OUT.FAB.fabid")
         Select Case iFabId
             Case 102, 999
-                sAbsencheinMode = O.GetValue("CO.OUT.code")
-                If sAbsencheinMode.Trim.Length = 0 Then sAbsencheinMode = O.GetValue("CO.OUT.name")
+                sCoCode = O.GetValue("CO.OUT.code")
+                If sCoCode.Trim.Length = 0 Then sCoCode = O.GetValue("CO.OUT.name")
                 ' Codes are cut to five characters so a longer name still matches the case labels.
-                If sAbsencheinMode.Length > 4 Then sAbsencheinMode = sAbsencheinMode.Substring(0, 5)
-                Select Case sAbsencheinMode
+                If sCoCode.Length > 4 Then sCoCode = sCoCode.Substring(0, 5)
+                Select Case sCoCode
                     Case "UE001", "UE003", "UR002", "UR004", "UR006", "UR010", "UR013"
                         lDbMax = 850
                     Case "UE005", "UE008"

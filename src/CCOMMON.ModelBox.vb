@@ -261,7 +261,7 @@ Partial Friend Class CCOMMON
 
         Dim bEXP As Boolean = False ' 2014.03.12
         Dim bGP As Boolean = False
-        Dim bfgflg As Boolean = False   ' 070524
+        Dim bFoundInComm As Boolean = False   ' 070524
 
         ' Channels 19998 and 19999 search a single profile: users 90001 and 90002 use E2024,
         ' everyone else uses EURO. Every other channel tries COMM first and then EURO.
@@ -306,14 +306,14 @@ Partial Friend Class CCOMMON
             End If
         Else
             If bGP = False Then
-                bfgflg = True
+                bFoundInComm = True
                 cModelBox = O.Lookup(xltblProf, "xtblModelBox", "StrKey='" & cKey.Replace("'", "''") & "' and Prof='COMM'")  ' Get Model Box from xTblModelBox
                 If cModelBox Is Nothing Then
-                    bfgflg = False
+                    bFoundInComm = False
                 End If
             End If
-            If bGP = True Then bfgflg = False
-            If bfgflg = False Then
+            If bGP = True Then bFoundInComm = False
+            If bFoundInComm = False Then
                 cModelBox = O.Lookup(xltblProf, "xtblModelBox", "StrKey='" & cKey.Replace("'", "''") & "' and Prof='EURO'")  ' Get Model(修正: COMMに探しにいけるようにしておく)
                 If cModelBox Is Nothing Then
                     Return "ERROR"

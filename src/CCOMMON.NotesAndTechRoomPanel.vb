@@ -66,18 +66,18 @@ Partial Friend Class CCOMMON
         FA_PianoDue = False
 
         Dim sName As String = oArg.Item(1)
-        Dim sPassaggioPerLapolizza As String
+        Dim sPointString As String
         Dim sOutSeids As String = String.Empty
         Dim sSerie As String = String.Empty
         Dim dLunPaso As String
 
         Select Case sName
             Case "SE"
-                sPassaggioPerLapolizza = O.GetValue("SE.CAD.npoint")
+                sPointString = O.GetValue("SE.CAD.npoint")
             Case "DS"
-                sPassaggioPerLapolizza = O.GetValue("DS.CAD.fpoint")
+                sPointString = O.GetValue("DS.CAD.fpoint")
             Case "DSREC"
-                sPassaggioPerLapolizza = O.GetValue("DS.CAD.fpoint")
+                sPointString = O.GetValue("DS.CAD.fpoint")
                 sOutSeids = O.GetValue("DS.OUT.seids")
                 sSerie = O.GetValue("DS.se")
             Case Else
@@ -88,13 +88,13 @@ Partial Friend Class CCOMMON
         End Select
 
 
-        If sPassaggioPerLapolizza = "?" Or sPassaggioPerLapolizza = "" Then
+        If sPointString = "?" Or sPointString = "" Then
             FA_PianoDue = False
         Else
             ' The length is the third comma-separated field. For example, "a,b,350" gives 350,
             ' which is over 300.
-            If Split(sPassaggioPerLapolizza, ",", , CompareMethod.Binary).Count > 1 Then
-                dLunPaso = Split(sPassaggioPerLapolizza, ",", , CompareMethod.Binary)(2)
+            If Split(sPointString, ",", , CompareMethod.Binary).Count > 1 Then
+                dLunPaso = Split(sPointString, ",", , CompareMethod.Binary)(2)
                 ' A value starting with "." gets a leading "0," so that CInt, which parses with
                 ' the current culture, reads it as a fraction. CInt then rounds to a whole number.
                 If dLunPaso.StartsWith(".") Then

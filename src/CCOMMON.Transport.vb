@@ -12,7 +12,7 @@ Partial Friend Class CCOMMON
         FA_DS_Trasportabile = "SI"
         Dim s As String = oArg.Item(1)
         Dim s_out As String = String.Empty
-        Dim i_DS_LARG As Integer = 0
+        Dim i_DS_LUNG As Integer = 0
         Dim i_DS_ALT As Integer = 0
         Dim i_DS_PROF As Integer = 0
         Dim i_DS_BF As Integer = 0
@@ -33,7 +33,7 @@ Partial Friend Class CCOMMON
         Try
             ' A lookup that does not convert to Integer throws, and the function then returns an
             ' empty string.
-            i_DS_LARG = CInt(O.GetValue("DS.OUT.length"))
+            i_DS_LUNG = CInt(O.GetValue("DS.OUT.length"))
             i_DS_ALT = O.GetValue("DS.OUT.height")
             i_DS_PROF = O.GetValue("DS.OUT.width")
             i_DS_BF = O.GetValue("DS.OUT.bframe")
@@ -289,9 +289,9 @@ Partial Friend Class CCOMMON
 
             ' Height is the cabinet height plus the base frame, then pallet 150 or plinth 120,
             ' roof 50 and upper openings. For example, 2000 + 100 + 120 + 50 + 240 = 2510.
-            Dim i_DS_ALT_CALC As Integer = CInt(i_DS_ALT + i_BF_Alt)
-            Dim i_DS_PROF_CALC As Integer = CInt(i_DS_PROF)
-            Dim i_DS_LARG_CALC As Integer = CInt(i_DS_LARG)
+            Dim i_DS_ALT_CALC As Integer = i_DS_ALT + i_BF_Alt
+            Dim i_DS_PROF_CALC As Integer = i_DS_PROF
+            Dim i_DS_LUNG_CALC As Integer = i_DS_LUNG
             ' The breakdown reads "ALTE: ...-PROF: ...-LUNG: ...", with each allowance given as
             ' "+value(label)".
             s_out = s_out & "ALTE: " & CStr(Math.Ceiling(i_DS_ALT))
@@ -353,14 +353,14 @@ Partial Friend Class CCOMMON
                 s_out += s_PROF_CALC
             End If
             Dim i_LARG_CALC As Integer = 0
-            s_out = s_out & "-LUNG: " & CStr(Math.Ceiling(i_DS_LARG))
+            s_out = s_out & "-LUNG: " & CStr(Math.Ceiling(i_DS_LUNG))
             ' The pallet allowance replaces the length openings instead of adding to them.
             If b_PallInPiedi Then
-                i_DS_LARG_CALC += 300
+                i_DS_LUNG_CALC += 300
                 s_out = s_out & "+300(Pallet)"
             Else
                 If b_RulliC Then
-                    i_DS_LARG_CALC += i_RulliC_Opening
+                    i_DS_LUNG_CALC += i_RulliC_Opening
                     s_out = s_out & "+" & CStr(Math.Ceiling(i_RulliC_Opening)) & "(S.Lungh)"
                 End If
             End If
@@ -368,12 +368,12 @@ Partial Friend Class CCOMMON
             ' The size order is length x height x depth, for example "1200x2510x740".
             Select Case s
                 Case "P"
-                    FA_DS_Trasportabile = CStr(i_DS_LARG_CALC) & "x" & CStr(i_DS_ALT_CALC) & "x" & CStr(i_DS_PROF_CALC)
+                    FA_DS_Trasportabile = CStr(i_DS_LUNG_CALC) & "x" & CStr(i_DS_ALT_CALC) & "x" & CStr(i_DS_PROF_CALC)
                 Case "L"
                     FA_DS_Trasportabile = s_out
 
                 Case Else
-                    FA_DS_Trasportabile = CStr(i_DS_LARG_CALC) & "x" & CStr(i_DS_ALT_CALC) & "x" & CStr(i_DS_PROF_CALC)
+                    FA_DS_Trasportabile = CStr(i_DS_LUNG_CALC) & "x" & CStr(i_DS_ALT_CALC) & "x" & CStr(i_DS_PROF_CALC)
             End Select
 
             FA_DS_Trasportabile = FA_DS_Trasportabile
@@ -427,13 +427,13 @@ Partial Friend Class CCOMMON
             If s_SC_ROTSPLIT = "2" Then
                 b_RT_Rot = True
             End If
-            Dim MFDLD As String = String.Empty
+            Dim s_BF_TextExt As String = String.Empty
             Dim s_MFD As String = String.Empty
             Dim i_BF_ID As Integer = 0
             ' 120 is used when no base frame accessory is found.
             Dim i_BF_MUSIS As Integer = 120
-            MFDLD = O.ExecuteString("{MI:ACFIELD;GD.AC;OUT.Cgrp;BFRAME;OUT.textext;NF}")
-            If MFDLD.Trim.Length > 0 Then
+            s_BF_TextExt = O.ExecuteString("{MI:ACFIELD;GD.AC;OUT.Cgrp;BFRAME;OUT.textext;NF}")
+            If s_BF_TextExt.Trim.Length > 0 Then
                 Dim arr_AC() As String = Nothing
                 s_MFD = O.GetValue("GD.AC")
                 If s_MFD.Trim.Length > 0 Then

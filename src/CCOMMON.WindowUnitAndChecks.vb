@@ -401,7 +401,7 @@ Partial Friend Class CCOMMON
         Dim Ef As String = oArg.item(2)
 
         Dim CmpUNA As String = O.GetValue("SE" & Cmp & ".OP")
-        Dim RemePosition As String = O.ExecuteString("{UN.SE-1.OUT.classkz}")
+        Dim sPrevClassKz As String = O.ExecuteString("{UN.SE-1.OUT.classkz}")
         Dim WithBy As String = O.GetValue("SE" & Cmp & ".CO1.INP.withby")
         Dim Typ As Integer = O.GetValue("SE" & Cmp & ".CO1.CAD.GsTyp")
 
@@ -430,7 +430,7 @@ Partial Friend Class CCOMMON
 
         'Se è un unità di trattamento aria
         'mi assicuro che ci sia un filtro in estrazione
-        If RemePosition = "?" Then
+        If sPrevClassKz = "?" Then
             ' Only the first OP whose airtyp is "1" decides. The filter is added unless that OP's
             ' classkz is "E".
             For i = 0 To CmpArr.Length - 1
@@ -508,7 +508,7 @@ Partial Friend Class CCOMMON
         If Rule = "Length" Then
             Dim SPSize As Integer = O.GetValue("SE" & BSE & ".OUT.intwidth")
             Dim SPForza As Integer = O.ExecuteString("{M:FA_DatiBatteria;SPFORCINE}")
-            Dim Alih As Integer = O.GetValue("CO" & nBSE & ".OUT" & Tip & "width")
+            Dim iCoilWidth As Integer = O.GetValue("CO" & nBSE & ".OUT" & Tip & "width")
             Dim Nip As Integer = O.ExecuteString("{M:FA_DatiBatteria;NIPPLI}")
 
             Dim varConIn As Integer = O.GetValue("CO" & nBSE & ".OUT" & Tip & "conin")
@@ -525,17 +525,17 @@ Partial Friend Class CCOMMON
                 varConIn = 54
             End If
 
-            FlagRes = Condivise_.CondiviseF.ControlWidthBA(SPSize, SPForza, Alih, Nip, varConIn, varQtaw)
+            FlagRes = Condivise_.CondiviseF.ControlWidthBA(SPSize, SPForza, iCoilWidth, Nip, varConIn, varQtaw)
 
         ElseIf Rule = "Height" Then
             Dim SPHeight As Integer = O.GetValue("SE" & BSE & ".OUT.intheight")
             Dim HCI As Integer = O.ExecuteString("{M:FA_DatiBatteria;HCI}")
             Dim HCS As Integer = O.ExecuteString("{M:FA_DatiBatteria;HCS}")
             Dim TypeWTG As Integer = O.Lookup("WtgGeoH", "tblWtGrp", "WtgID=" & O.Lookup("WtgID", "tblWtBase", "WtID=" & O.GetValue("CO" & nBSE & ".INP" & Tip & "wtid")))
-            Dim Alac As Integer = O.GetValue("CO" & nBSE & ".OUT" & Tip & "rlg")
+            Dim iCoilRows As Integer = O.GetValue("CO" & nBSE & ".OUT" & Tip & "rlg")
             Dim FlagVTS As Boolean = O.ExecuteString("{MI:LISTTEST;CO.AC;OUT.textext;DRAINS}")
             Dim FlagDrain As Boolean = O.ExecuteString("{MI:LISTTEST;SE.SC;OUT.name;VTS}")
-            FlagRes = Condivise_.CondiviseF.ControlHeightBA(SPHeight, HCI, HCS, TypeWTG, Alac, FlagVTS, FlagDrain)
+            FlagRes = Condivise_.CondiviseF.ControlHeightBA(SPHeight, HCI, HCS, TypeWTG, iCoilRows, FlagVTS, FlagDrain)
         End If
 
         Return FlagRes
@@ -546,12 +546,12 @@ Partial Friend Class CCOMMON
         'PORTATA ARIA
         Dim vUnitSE As String = oArg.item(1)
         Dim vDataUN As String = oArg.item(2)
-        Dim vStstsOrderfLines As Object = oArg.item(3)
+        Dim vLineOrder As Object = oArg.item(3)
         Dim vDataUNFirst As String = String.Empty
         Dim vDataUnCnv As String = String.Empty
-        Dim vSid_Betta36 As String = String.Empty
-        Dim vFld_Betta36 As Double = -1
-        Dim vFld_Betta36CNV As Double = -1
+        Dim vAirflowUnit As String = String.Empty
+        Dim vAirflow As Double = -1
+        Dim vAirflowConverted As Double = -1
 
         ' In FMode 1 a request for unit 1 returns empty, and any other unit reads the data of unit
         ' 1. In FMode 0 a request for unit 2 returns empty.
@@ -561,43 +561,43 @@ Partial Friend Class CCOMMON
         End If
         If O.GetValue("GD.DES.FMode") = 0 And vUnitSE = 2 Then Return vDataUNFirst
 
-        vSid_Betta36 = O.GetValue("UN" & vUnitSE & ".AVAR.sid4")
-        vFld_Betta36 = O.GetValue("UN" & vUnitSE & ".AVAR.fld4")
+        vAirflowUnit = O.GetValue("UN" & vUnitSE & ".AVAR.sid4")
+        vAirflow = O.GetValue("UN" & vUnitSE & ".AVAR.fld4")
 
-        Select Case vSid_Betta36
+        Select Case vAirflowUnit
             Case "m³/h"
                 vDataUnCnv = "m³/s"
                 ' Worked example: 1000 m³/h / 3600 = 0.28 m³/s, rounded to two decimals.
-                vFld_Betta36CNV = Math.Round(vFld_Betta36 / 3600, 2)
+                vAirflowConverted = Math.Round(vAirflow / 3600, 2)
             Case "m³/s"
                 vDataUnCnv = "m³/h"
-                vFld_Betta36CNV = Math.Round(vFld_Betta36 * 3600, 0)
+                vAirflowConverted = Math.Round(vAirflow * 3600, 0)
             Case "cfm"
                 vDataUnCnv = "m³/h"
                 ' The factor converts cfm to m³/h. Worked example: 1000 cfm gives Round(1699.01) =
                 ' 1699.
-                vFld_Betta36CNV = Math.Round(vFld_Betta36 * 1.69901, 0)
+                vAirflowConverted = Math.Round(vAirflow * 1.69901, 0)
         End Select
 
 
         If vDataUN = "Meh" Then
             ' "First" returns the stored value and unit. Any other order value returns the
             ' converted one.
-            If vStstsOrderfLines = "First" Then
-                vDataUNFirst = vSid_Betta36
+            If vLineOrder = "First" Then
+                vDataUNFirst = vAirflowUnit
             Else
                 vDataUNFirst = vDataUnCnv
             End If
         ElseIf vDataUN = "Airflow" Then
-            If vStstsOrderfLines = "First" Then
-                vDataUNFirst = vFld_Betta36.ToString()
+            If vLineOrder = "First" Then
+                vDataUNFirst = vAirflow.ToString()
             Else
                 ' An unknown unit leaves the converted value at -1, so the second line shows an
                 ' empty string.
-                If vFld_Betta36CNV = -1 Then
+                If vAirflowConverted = -1 Then
                     vDataUNFirst = ""
                 Else
-                    vDataUNFirst = vFld_Betta36CNV.ToString()
+                    vDataUNFirst = vAirflowConverted.ToString()
                 End If
             End If
         ElseIf vDataUN = "PSU" Then

@@ -30,16 +30,16 @@ Friend Class CEXTENSIONS
 
     Public Function ALTEZZAPTD(ByVal oArg As Object) As String
         Dim sspid As Integer
-        Dim TNORD As Integer
+        Dim iFMode As Integer
 
         ' The SPCU inputs are filled only when sspid is 0 and FMode is 3. In every other case all
         ' five are reset to 0. The return value is always "0".
         sspid = O.ListID("SE.SC", "OUT.ClassKz", "SSP")
-        TNORD = O.GetValue("GD.DES.FMode")
-        If sspid = 0 And TNORD = 3 Then
+        iFMode = O.GetValue("GD.DES.FMode")
+        If sspid = 0 And iFMode = 3 Then
             O.SetValue("SE.INP.SPCU.spcsz") = 1
             O.SetValue("SE.INP.SPCU.unitid") = O.GetValue("UN1.US.UnitID")
-            If TNORD = 3 Then
+            If iFMode = 3 Then
                 O.SetValue("SE.INP.SPCU.intwidth") = O.GetValue("UN1.US.SizeB")
                 ' Inner height is the mean of the two unit heights less 44. With heights 2000 and
                 ' 1800 this gives 1856.
@@ -652,8 +652,8 @@ Friend Class CEXTENSIONS
         Dim ris As Integer, base, Altez, base1 As Double
         Dim tavtr As Integer
 
-        Dim _dsdl As Integer
-        Dim _secmbxb As String
+        Dim iDsId As Integer
+        Dim sDsSections As String
 
         Dim clase As String = String.Empty
 
@@ -670,10 +670,10 @@ Friend Class CEXTENSIONS
         ' Pos and DS are read from the current record of the utility recordset. Pos selects which
         ' side rule applies below.
         base1 = rs.Fields("Pos").Value
-        _dsdl = rs.fields("DS").value
-        _secmbxb = O.GetValue("DS" & CStr(_dsdl) & ".SE")
+        iDsId = rs.fields("DS").value
+        sDsSections = O.GetValue("DS" & CStr(iDsId) & ".SE")
 
-        Dim sse() As String = Split(_secmbxb, ",", -1)
+        Dim sse() As String = Split(sDsSections, ",", -1)
 
         Dim secla As String = String.Empty
 
@@ -695,7 +695,7 @@ Friend Class CEXTENSIONS
         Dim spazio_occupato_immondizie As Boolean = False
         Dim toca As Double
         Dim MatID7 As Integer
-        Dim MatISO7 As String
+        Dim sSplitClass As String
 
 
         MatID7 = O.GetValue("GD.CQ.MatID7")
@@ -710,13 +710,13 @@ Friend Class CEXTENSIONS
         End If
 
 
-        Dim sssz As Integer
-        ' Every pass overwrites MatISO7, toca, big2 and toNODC, so only the last section in the DS
+        Dim iSeId As Integer
+        ' Every pass overwrites sSplitClass, toca, big2 and toNODC, so only the last section in the DS
         ' list decides the layout.
         For Cbx = 0 To UBound(sse)
-            sssz = sse(Cbx)
-            secla = O.GetValue("SE" & CStr(sssz) & ".OUT.ClassKz")
-            big2 = O.GetValue("SE" & CStr(sssz) & ".OUT.length")
+            iSeId = sse(Cbx)
+            secla = O.GetValue("SE" & CStr(iSeId) & ".OUT.ClassKz")
+            big2 = O.GetValue("SE" & CStr(iSeId) & ".OUT.length")
             big1 = O.GetValue("UN1.US.sizeh")
 
             ' toRI is read only when UN2.SE is not "?"; otherwise it keeps its earlier value.
@@ -732,20 +732,20 @@ Friend Class CEXTENSIONS
             End If
             Select Case secla
                 Case "PTD"
-                    MatISO7 = "PTD"
+                    sSplitClass = "PTD"
                     toca = 0
                 Case "PTDF"
-                    MatISO7 = "PTDF"
+                    sSplitClass = "PTDF"
                     toca = 150
                 Case "RTC"
-                    MatISO7 = "RTC"
+                    sSplitClass = "RTC"
                     toca = 0
                 Case "RTCF"
-                    MatISO7 = "RTCF"
+                    sSplitClass = "RTCF"
                     toca = 150
                 Case Else
                     toca = 0
-                    MatISO7 = ""
+                    sSplitClass = ""
             End Select
 
 
@@ -753,7 +753,7 @@ Friend Class CEXTENSIONS
         Dim testoline As System.Text.StringBuilder = New System.Text.StringBuilder
 
         testoline.AppendLine("LAYOUT")
-        Select Case MatISO7
+        Select Case sSplitClass
 
             Case "PTD"
                 Select Case base1
@@ -900,20 +900,20 @@ Friend Class CEXTENSIONS
     Public Function GetPTBy(ByVal oArg As Object) As Integer
         Dim w, h As Double
         Dim PTag As String
-        Dim ssws() As String
-        Dim ssss As Integer
+        Dim aScIds() As String
+        Dim iScId As Integer
         Dim L As String
         Dim t As String
 
         PTag = oArg.Item(1)
         L = oArg.Item(2)
-        ssws = Split(O.GetValue("SE.SC"), ",", -1)
-        For s = 0 To UBound(ssws)
-            ssss = ssws(s)
-            t = O.GetValue("SC" & CStr(ssss) & ".PTag")
+        aScIds = Split(O.GetValue("SE.SC"), ",", -1)
+        For s = 0 To UBound(aScIds)
+            iScId = aScIds(s)
+            t = O.GetValue("SC" & CStr(iScId) & ".PTag")
             If t = PTag Then
-                w = O.GetValue("SC" & CStr(ssss) & ".OUT.Width")
-                h = O.GetValue("SC" & CStr(ssss) & ".OUT.Height")
+                w = O.GetValue("SC" & CStr(iScId) & ".OUT.Width")
+                h = O.GetValue("SC" & CStr(iScId) & ".OUT.Height")
                 Exit For
             End If
         Next
@@ -931,15 +931,15 @@ Friend Class CEXTENSIONS
     ''' </summary>
     Public Function GetSSPZ(ByVal oArg As Object) As Integer
         Dim Z As Double
-        Dim RE() As String
-        Dim re1 As String
-        Dim sspa As Integer
-        RE = Split(O.GetValue("SE.SC"), ",", -1)
-        For i = 0 To UBound(RE)
-            sspa = RE(i)
-            re1 = O.GetValue("SC" & CStr(sspa) & ".OUT.ClassKz")
-            If re1 = "SSP" Then
-                Z = O.GetValue("SC" & CStr(sspa) & ".INP.PosZ")
+        Dim aScIds() As String
+        Dim sClassKz As String
+        Dim iScId As Integer
+        aScIds = Split(O.GetValue("SE.SC"), ",", -1)
+        For i = 0 To UBound(aScIds)
+            iScId = aScIds(i)
+            sClassKz = O.GetValue("SC" & CStr(iScId) & ".OUT.ClassKz")
+            If sClassKz = "SSP" Then
+                Z = O.GetValue("SC" & CStr(iScId) & ".INP.PosZ")
                 Exit For
             End If
         Next i

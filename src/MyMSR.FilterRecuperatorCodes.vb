@@ -128,8 +128,7 @@ Partial Public Class MyMSR
         Dim CodFiltri As String = String.Empty
         Dim numbSz As Integer = _pSection.numberSection
         Dim posContrFiltro As Integer = -1
-        Dim utcLookUP As String
-        Dim esconderodegreColonnaFiltro As String = String.Empty
+        Dim sFilterClass As String = String.Empty
         Dim perHrxSomma As Double = 0
         Dim posContrRecupHr As Integer = -1
         Dim i As Integer
@@ -149,7 +148,7 @@ Partial Public Class MyMSR
                     End If
                     If O.GetValue("CO" & posContrFiltro & ".OUT.Fclass").ToString.Trim <> "?" Then
 
-                        esconderodegreColonnaFiltro = O.GetValue("CO" & posContrFiltro & ".OUT.Fclass").ToString.Trim
+                        sFilterClass = O.GetValue("CO" & posContrFiltro & ".OUT.Fclass").ToString.Trim
 
                     End If
 

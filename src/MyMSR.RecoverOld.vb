@@ -1,6 +1,6 @@
 Partial Public Class MyMSR
 
-    Public Sub QuavotoMSR()
+    Public Sub RecoverRg2Rg4Selection()
         Dim xRows As ArrayList = New ArrayList()
         ' State flag. True while searching for a question header, False while waiting for that
         ' header's chosen option.

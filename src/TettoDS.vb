@@ -77,8 +77,8 @@ Public Class TettoDS
             Next
 
             ''ALTRE ISTRUZIONI
-            For Each itico As String In altre_istruzoni
-                parametri_istruzione = itico.Split("§")
+            For Each altraIstruzione As String In altre_istruzoni
+                parametri_istruzione = altraIstruzione.Split("§")
                 istruzione = parametri_istruzione(0)
 
                 Select Case istruzione

@@ -3,7 +3,7 @@ Partial Public Class formReg
 
 #Region "button and menu"
 
-    Private Sub btnProva_Click(sender As Object, e As EventArgs) Handles btnRecover.Click
+    Private Sub btnRecover_Click(sender As Object, e As EventArgs) Handles btnRecover.Click
 
         ' Recovery needs the MSR key to be RG4 or RG2; any other key stops here.
         If O.GetValue("GD.MSR.key") = "RG4" Or O.GetValue("GD.MSR.key") = "RG2" Then
@@ -11,13 +11,13 @@ Partial Public Class formReg
             MsgBox("Missing MSR RG2 or RG4", vbInformation, "MSR") : Exit Sub
         End If
 
-        ' Every question is reset before QuavotoMSR runs, so no earlier answer carries over.
+        ' Every question is reset before RecoverRg2Rg4Selection runs, so no earlier answer carries over.
         For k As Integer = 0 To MSR.CountQuestion() - 1
             MSR.ManualCheckQuestions(k)
             MSR.UncheckAllAnswers(k)
         Next
 
-        MSR.QuavotoMSR()
+        MSR.RecoverRg2Rg4Selection()
         ' Sauter is active but the Sauter question is not enabled, so Carel is forced. The Tag is
         ' set to "OFF" first because btnCarel_Click does nothing while its Tag is "ON".
         If Not xActivateFields("bSauterQ") And xActivateFields("bSauter") Then
@@ -187,7 +187,7 @@ Partial Public Class formReg
 
     End Sub
 
-    Private Sub btnQE_Click(sender As Object, e As EventArgs) Handles btnQeStamp.Click
+    Private Sub btnQeStamp_Click(sender As Object, e As EventArgs) Handles btnQeStamp.Click
 
         Dim noProcessore As Boolean = False ' da recuperare
         Dim cUser As String = String.Empty ' da recuperare

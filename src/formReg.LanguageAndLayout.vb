@@ -350,7 +350,7 @@ Partial Public Class formReg
         Me.Refresh()
     End Sub
 
-    Private Sub btnExtra_Click(sender As Object, e As EventArgs) Handles btnPID.Click
+    Private Sub btnPID_Click(sender As Object, e As EventArgs) Handles btnPID.Click
         If Not Directory.Exists("C:\PDF") Then Directory.CreateDirectory("C:\PDF")
 
         ' The previous export is deleted first, so if GetPID returns Nothing no older UTA.xml is

@@ -42,7 +42,7 @@ Partial Public Class formReg
     Public Property O As airCalcMacroWrapper.CAclMkrHelper
     Public Property toRecalculate As Boolean
 
-    Private Sub pnlTopBorder_MouseDown(sender As Object, e As MouseEventArgs) Handles btnMove.MouseDown
+    Private Sub btnMove_MouseDown(sender As Object, e As MouseEventArgs) Handles btnMove.MouseDown
         ' Keep the cursor's offset from the form's top-left corner so the form does not jump under
         ' the cursor. For example, with the form at (100,50) and a click at screen (130,60), the
         ' offset is (30,10). Moving the cursor to (200,100) then puts the form at (170,90).
@@ -51,7 +51,7 @@ Partial Public Class formReg
         backPanel.Focus()
     End Sub
 
-    Private Sub pnlTopBorder_MouseMove(sender As Object, e As MouseEventArgs) Handles btnMove.MouseMove
+    Private Sub btnMove_MouseMove(sender As Object, e As MouseEventArgs) Handles btnMove.MouseMove
 
         ' Only a left-button drag moves the form.
         If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -63,19 +63,19 @@ Partial Public Class formReg
         backPanel.Focus()
     End Sub
 
-    Private Sub picResize_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseDown
+    Private Sub btnResize1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseDown
         If (e.Button = System.Windows.Forms.MouseButtons.Left) Then
             GripDrag = True
             InitialSizeX = (Form.ActiveForm.Width)
             InitialSizeY = (Form.ActiveForm.Height)
             ' Cursor.Hide is counted by Windows, so it must be matched by the Cursor.Show in
-            ' picResize_MouseUp.
+            ' btnResize1_MouseUp.
             System.Windows.Forms.Cursor.Hide()
         End If
         backPanel.Focus()
     End Sub
 
-    Private Sub picResize_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseMove
+    Private Sub btnResize1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseMove
         If GripDrag Then
             Me.Width = InitialSizeX + (System.Windows.Forms.Cursor.Position.X - (Me.Width + Me.Location.X))
             Me.Height = InitialSizeY + (System.Windows.Forms.Cursor.Position.Y - (Me.Height + Me.Location.Y))
@@ -89,7 +89,7 @@ Partial Public Class formReg
         backPanel.Focus()
     End Sub
 
-    Private Sub picResize_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseUp
+    Private Sub btnResize1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnResize1.MouseUp
         ' Always clears the drag, and shows the cursor again only when a drag had hidden it.
         If GripDrag Then
             System.Windows.Forms.Cursor.Show()

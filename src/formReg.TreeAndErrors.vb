@@ -417,7 +417,7 @@ Partial Public Class formReg
     End Sub
 
 
-    Private Sub btnInizia_Click(sender As Object, e As EventArgs) Handles btnPreviousConfig.Click
+    Private Sub btnPreviousConfig_Click(sender As Object, e As EventArgs) Handles btnPreviousConfig.Click
 
         Dim filePath As String = "C:\configurator\aircalc2\DAT10041\RES\MSR\QuestionsAnswered.txt"
         Dim fileWriter As StreamWriter
@@ -511,7 +511,7 @@ Partial Public Class formReg
         userLevel = iLvl
     End Sub
 
-    Private Sub btnTemp_Click(sender As Object, e As EventArgs) Handles btnReset.Click
+    Private Sub btnReset_Click(sender As Object, e As EventArgs) Handles btnReset.Click
 
         Dim result As MsgBoxResult = MsgBox("Are you sure you want to reconfigure MSR ?", MsgBoxStyle.YesNo, "MSR")
         If result = MsgBoxResult.Yes Then
