@@ -271,10 +271,8 @@ Partial Friend Class CCOMMON
         '5696 end
 
         If oArg.Item(1) = "PREZZO" Then
-            kPriceBase = kPriceBase
             oRet = O.ToRound(kPriceBase, 2, 0.5)
         ElseIf oArg.Item(1) = "PESO" Then
-            kPriceBase = kPriceBase
             oRet = O.ToRound(kPesoAntiscorr, 2, 0.5)
         Else
             oRet = 0

@@ -51,7 +51,6 @@ Partial Friend Class CCOMMON
         Dim Pallet As Boolean = False
         Dim Tetto1 As Integer = 0
         Dim Tetto2 As Integer = 0
-        Dim Sification As Boolean = False
         Dim FrameTypePlus As Integer = 0
 
         ' Log Acceleratore TALVETIX
@@ -78,7 +77,6 @@ Partial Friend Class CCOMMON
 
             Tetto1 = O.ListTest("GD.AC", "OUT.cgrp", "ROOF")
             Tetto2 = O.ListTest("GD.AC", "OUT.cgrp", "ROOFS")
-            If Tetto1 = -1 Or Tetto2 = -1 Then Sification = True
 
             ' IFRAME BASE ********************************************************************************************************************************************
             If Frame_Base > 0 Then FrameTypePlus = FA_I_BFRAMETYPE("A", Frame_Base)

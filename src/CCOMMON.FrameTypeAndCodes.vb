@@ -228,8 +228,8 @@ Partial Friend Class CCOMMON
         oArg.Command = "/OK"
     End Function
     Public Function FA_Replace(ByVal oArg As Object)
-        Dim str As String = New String(String.Empty)
-        Dim stringToInit As String = New String(String.Empty)
+        Dim str As String
+        Dim stringToInit As String
         str = oArg.item(1)
         stringToInit = oArg.item(2)
         str = str.Replace("Error", "")
@@ -310,7 +310,6 @@ Partial Friend Class CCOMMON
                 Exit For
             End If
         Next _idsct
-        FA_DS_SSP = FA_DS_SSP
     End Function
     'PESO SEZIONE
     Public Function FA_PesoSezione(ByVal oArg As Object)

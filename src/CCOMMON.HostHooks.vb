@@ -297,7 +297,6 @@ Partial Class CCOMMON
     ''' </summary>
     Function IsProd2(ByVal oArg)
         IsProd2 = 1
-        Dim User As String
         Dim sReturn As String = String.Empty
         Dim sValue As String = String.Empty
         Dim pLev As Integer = 0

@@ -91,7 +91,7 @@ Partial Friend Class CCOMMON
                             ' token leaves field 6 out rather than defaulting it.
                             dValue = dValue / 10
                             sParameterPV = CStr(dValue)
-                            xLineMakerParametersList.Add("6#" & CStr(sParameterPV))
+                            xLineMakerParametersList.Add("6#" & sParameterPV)
                         End If
 
                         xLineMakerParametersList.Add("7#" & vtParValues(5))
@@ -125,7 +125,6 @@ Partial Friend Class CCOMMON
                         ' token, including ones already used as fields 2 to 7.
                         For Each vtCurrentParValues In vtParValues
                             If vtCurrentParValues.Length >= 7 Then
-                                vtCurrentParValues = vtCurrentParValues
                                 vtFound = True
 
                                 'VCALZAVA

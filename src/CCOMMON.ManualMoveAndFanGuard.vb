@@ -12,7 +12,6 @@ Public Function FA_ManualMove(oArg As Object) As Object
   Dim sTxt As String = String.Empty
   Dim sLft As String = String.Empty
   Dim sELV As String = String.Empty
-  Dim nn As String
   Dim sUni As String
   Dim vUni(-1) As String
   Dim vCO(-1) As String

@@ -5,7 +5,6 @@ Partial Friend Class CCOMMON
 
         Dim d, w As Double
         Dim modelW, modelN As Double
-        Dim u, v As Double
         Dim modelU, modelV As Double
         Dim classKZ As Object
         Dim tempN As Object
@@ -122,7 +121,6 @@ Partial Friend Class CCOMMON
 
         Dim d, w As Double
         Dim modelW, modelN As Double
-        Dim u, v As Double
         Dim modelU, modelV As Double
         Dim ce As Integer
         Dim jciN As Integer

@@ -368,7 +368,6 @@ Partial Friend Class CCOMMON
         If O.GetValue("CO.CAD.pos1") = "1" Then bParLat = True 'I = 4
         CorreggiSiglaERI = sSisla
         Dim NumC As Integer = -1
-        LatoAttacchi = LatoAttacchi
         If dByPassAttivo = 1 Or dByPassAttivo = 3 Then
             If sSisla.Contains("-") Then
 

@@ -109,7 +109,6 @@ Partial Friend Class CCOMMON
         Dim aOp() As String
         Dim iOp As Integer = 0
         Dim sSc As String = String.Empty
-        Dim aSc() As String
         Dim iSc As Integer = 0
 
         Dim bProm As Boolean = False
@@ -242,7 +241,6 @@ Partial Friend Class CCOMMON
         Dim aOp() As String
         Dim iOp As Integer = 0
         Dim sSc As String = String.Empty
-        Dim aSc() As String
         Dim iSc As Integer = 0
         Dim sTmp As String = String.Empty
         Dim bDue As Boolean = False

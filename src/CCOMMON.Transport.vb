@@ -376,11 +376,9 @@ Partial Friend Class CCOMMON
                     FA_DS_Trasportabile = CStr(i_DS_LUNG_CALC) & "x" & CStr(i_DS_ALT_CALC) & "x" & CStr(i_DS_PROF_CALC)
             End Select
 
-            FA_DS_Trasportabile = FA_DS_Trasportabile
 
         Catch ex As Exception
             FA_DS_Trasportabile = ""
-            FA_DS_Trasportabile = FA_DS_Trasportabile
         Finally
             ' "/OK" is set even when the calculation failed and returned an empty string.
             oArg.Command = "/OK"

@@ -150,7 +150,6 @@ Partial Friend Class CCOMMON
             End If
         End If
 
-        FA_DoorFTH = FA_DoorFTH
     End Function
 
     ''' <summary>
@@ -177,7 +176,6 @@ Partial Friend Class CCOMMON
                 FA_DoorFT = 610
         End Select
 
-        FA_DoorFT = FA_DoorFT
     End Function
 
     ''' <summary>

@@ -357,7 +357,6 @@ Optional _conCablEMont As Boolean = False, Optional _campo As String = "value") 
         Dim SE2 As String = O.GetValue("UN2.SE")
 
         Dim elementsSE As String() = Split(SE1, ",")
-        Dim elementsStrategicSE As String()
         Dim lunghezzeSE() As Integer
         Dim kzSE() As String
 

@@ -19,7 +19,6 @@ Partial Public Class MyMSR
 
         Dim PSCode As String = String.Empty
 
-        Dim esponSonde As Boolean
         Dim sonda As String = String.Empty
         '''' devo capire in quale sezione va la sonda dell'umidità ed entalpia 
         ''cerco la prima immssione con la varibaile sondehr
@@ -124,7 +123,6 @@ Partial Public Class MyMSR
     ''' instead.
     ''' </summary>
     Public Function FiltersCode(_pSection As xSection) As String
-        Dim esContr As Boolean
         Dim CodFiltri As String = String.Empty
         Dim numbSz As Integer = _pSection.numberSection
         Dim posContrFiltro As Integer = -1
@@ -200,7 +198,6 @@ Partial Public Class MyMSR
     ''' I/O point, actuator and alarm note.
     ''' </summary>
     Public Function RecuperatorsCode(_pSection As xSection) As String
-        Dim esCont As Boolean
         Dim Code As String = String.Empty
         Dim pump As Actuator
         If xActivateFields("bSondaAntigeloREC") Then
@@ -348,9 +345,6 @@ Partial Public Class MyMSR
     ''' otherwise returns an empty string.
     ''' </summary>
     Public Function RunArroundCoilsCode(_pSection As xSection) As String
-        Dim esAlimQE As Boolean
-        Dim pump As Actuator
-        Dim pompaRunAround As Boolean
         Dim cod As String = String.Empty
         If xActivateFields("bDOPompaCKV") Then
             cod &= GetDirectCode("PredRunAround", _pSection, "IO", 1, "", -1, "", False, "value")
