@@ -257,17 +257,17 @@ Public Class Answer
 		If sBoolVariable <> String.Empty AndAlso xActivateFields(sBoolVariable) AndAlso sError <> String.Empty AndAlso xActivateFields(sError) Then
 			' Language 0 uses entry 0 and language 3 uses entry 2. Every other language uses
 			' entry 1.
-			If SistemaAircalc.idLanguage = 0 Then
+			If SistemaAircalc.idLanguage = LanguageSelection.Italiano Then
 				result = messageErrorVector(SistemaAircalc.idLanguage)
-			ElseIf SistemaAircalc.idLanguage = 3 Then
+			ElseIf SistemaAircalc.idLanguage = LanguageSelection.French Then
 				result = messageErrorVector(2)
 			Else
 				result = messageErrorVector(1)
 			End If
 		ElseIf sBoolVariable <> String.Empty AndAlso xActivateFields(sBoolVariable) AndAlso sError2 <> String.Empty AndAlso xActivateFields(sError2) Then
-			If SistemaAircalc.idLanguage = 0 Then
+			If SistemaAircalc.idLanguage = LanguageSelection.Italiano Then
 				result = messageErrorVector(SistemaAircalc.idLanguage)
-			ElseIf SistemaAircalc.idLanguage = 3 Then
+			ElseIf SistemaAircalc.idLanguage = LanguageSelection.French Then
 				result = messageErrorVector(2)
 			Else
 				result = messageErrorVector(1)

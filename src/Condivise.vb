@@ -218,9 +218,7 @@ Public Class Condivise
         End If
 
         If bConVascaIncassata Then
-            ' This 40 equals VarGlob.HVascaIncassata but is not read from it, so changing one
-            ' does not change the other.
-            iSuppInternCluerance -= 40
+            iSuppInternCluerance -= VarGlob.HVascaIncassata
         End If
 
         If iSuppInternCluerance < 10 Or iSuppInternCluerance > 15 Then

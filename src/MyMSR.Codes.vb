@@ -38,10 +38,10 @@ Partial Public Class MyMSR
                         End If
                         ' UN 1 counts as supply and UN 2 as extract. Sections with other UN values
                         ' add to neither count.
-                        If _sect.UN = 1 Then
+                        If _sect.UN = manageUnit.One Then
                             nSupplyMW = True
                             nCounterSupplyMw = nCounterSupplyMw + _sect.HowMuchElement("MICROW")
-                        ElseIf _sect.UN = 2 Then
+                        ElseIf _sect.UN = manageUnit.Two Then
                             nExtractMW = True
                             nCounterExtractMw = nCounterExtractMw + _sect.HowMuchElement("MICROW")
                         End If
@@ -483,7 +483,7 @@ Partial Public Class MyMSR
             If sez.ElectricalPanel Then
                 secReferenceQe = sez
                 Exit For
-            ElseIf sez.UN = 1 And sez.lastSE Then
+            ElseIf sez.UN = manageUnit.One And sez.lastSE Then
                 secReferenceQe = sez
             End If
         Next
@@ -556,9 +556,9 @@ Partial Public Class MyMSR
                 ' Language id 0 gives Italian and 3 gives French. Every other id falls back to
                 ' English.
                 Select Case SistemaAircalc.idLanguage
-                    Case 0  'Italian
+                    Case LanguageSelection.Italiano  'Italian
                         criticalErrorString = "Troppi segnali in/out. Cambiare marca regolazione o diminuire/cambiare modo di regolare i componenti."
-                    Case 3  'French
+                    Case LanguageSelection.French  'French
                         criticalErrorString = "Trop de signaux d'E/S. Changer de marque de régulation ou réduire/modifier le mode de régulation des composants."
                     Case Else   'English
                         criticalErrorString = "Too many I/O signals. Change the control brand or reduce/change the component control mode."

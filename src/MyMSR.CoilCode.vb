@@ -46,7 +46,7 @@ Partial Public Class MyMSR
         Dim medtaSystem As Double = 10.0
         ' **********************************************
         '
-        If _pSection.UN = 2 Then
+        If _pSection.UN = manageUnit.Two Then
             ' This exit runs before any probe, I/O or actuator is registered, so nothing at all is
             ' produced for such a section.
             Return Code
@@ -403,7 +403,7 @@ Partial Public Class MyMSR
                         Call myQE.AddActiveIO("AO", "Valvola Batteria Vapore (predisposizione)")
                     End If
                     '
-                    If _pSection.UN = 1 Then
+                    If _pSection.UN = manageUnit.One Then
                         ' UN = 1 names the elements on the supply side, any other value names them
                         ' on the return side.
                         Call myQE.AddNameElementsMand("le Batterie a vapore")
@@ -528,7 +528,7 @@ Partial Public Class MyMSR
                 Call myQE.AddElementForPrint(typeBatt, Descrcee, 1, PotCEE, TensEE,
                                     FrqHz, NumStadiPhCEE, AEE, 0, "", "", contDesc,
                                       NumStadiCEE, "")
-                If _pSection.UN = 1 Then
+                If _pSection.UN = manageUnit.One Then
                     Call myQE.AddAccessories("Il comando per le Batterie Elettriche dovrà essere interbloccato dal flusso di mandata e direttamente dal termostato")
                 Else
                     Call myQE.AddNameElementsRip("le Batterie Elettriche")

@@ -65,7 +65,7 @@ Partial Public Class MyMSR
 
         For Each xs As xSection In UTA
             ' Sections with UN = 2 are skipped and do not advance i.
-            If xs.UN <> 2 Then
+            If xs.UN <> manageUnit.Two Then
                 Select Case xs.name
                     Case "WTH", "WTK", "WTE"
 

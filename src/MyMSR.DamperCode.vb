@@ -303,10 +303,10 @@ Partial Public Class MyMSR
                                 ' An actuator type and label are set only for UN 1 with airtyp 2
                                 ' (supply) or for UN 2 or airtyp 4 (return). Other combinations
                                 ' keep jsOnOff at 1 but leave the label empty.
-                                If _pSection.UN = 1 And airtyp = 2 Then
+                                If _pSection.UN = manageUnit.One And airtyp = 2 Then
                                     onoff = "NO-Serranda O/F Mandata"
                                     serro.ActuatorSetType("ServocomandoAriaMandata")
-                                ElseIf _pSection.UN = 2 Or airtyp = 4 Then
+                                ElseIf _pSection.UN = manageUnit.Two Or airtyp = 4 Then
                                     onoff = "NO-Serranda O/F Ripresa"
                                     serro.ActuatorSetType("ServocomandoAriaRipresa")
                                 End If
@@ -315,10 +315,10 @@ Partial Public Class MyMSR
                             If xActivateFields("bOnOffConMollaSerrandaMR") Then
                                 jsOnOff = 1
                                 jsRitornoMolla = 1
-                                If _pSection.UN = 1 And airtyp = 2 Then
+                                If _pSection.UN = manageUnit.One And airtyp = 2 Then
                                     onoff = "NO-Serranda O/F Mandata R/M"
                                     serro.ActuatorSetType("ServocomandoAriaMandata")
-                                ElseIf _pSection.UN = 2 Or airtyp = 4 Then
+                                ElseIf _pSection.UN = manageUnit.Two Or airtyp = 4 Then
                                     onoff = "NO-Serranda O/F Ripresa R/M"
                                     serro.ActuatorSetType("ServocomandoAriaRipresa")
                                 End If
@@ -329,7 +329,7 @@ Partial Public Class MyMSR
                                 Case "PTD", "PTDF", "RT", "RTCF", "RTC" 'PTD = UTA TUTTO TUBO, RTD = RECUPERATORE RUOTA ENREGIA 
 
                                 Case Else
-                                    If _pSection.UN = 1 Then
+                                    If _pSection.UN = manageUnit.One Then
                                         serro.ActuatorSetPositionOnCO(2)
                                     Else
                                         serro.ActuatorSetPositionOnCO(-2)

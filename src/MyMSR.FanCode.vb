@@ -38,7 +38,7 @@ Partial Public Class MyMSR
         Dim strTipoFan As String = "Mandata"
         ' Any UN other than 2 is labelled Mandata here, while the motor and inverter names below
         ' treat any UN other than 1 as Ripresa.
-        If _pSection.UN = 2 Then strTipoFan = "Ripresa"
+        If _pSection.UN = manageUnit.Two Then strTipoFan = "Ripresa"
 
         'cerco il numero ventilatore
         For i As Integer = 0 To _pSection.components.Count - 1
@@ -75,7 +75,7 @@ Partial Public Class MyMSR
         Dim strNameMotore As String = String.Empty
         Dim strNameInverter As String = String.Empty
 
-        If _pSection.UN = 1 Then
+        If _pSection.UN = manageUnit.One Then
             strNameMotore = "Motore di Mandata"
             strNameInverter = "Inverter di Mandata"
         Else
@@ -238,7 +238,7 @@ Partial Public Class MyMSR
             'PRESENZA DELLO STATO OPERATIVO FUNZIONAMENTI DEI FAN
             '++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
-            If (_pSection.UN = 1 And xActivateFields("bPressostatoFanAM")) Or (_pSection.UN = 2 And xActivateFields("bPressostatoFanAR") Or xActivateFields("bSauter") And xActivateFields("bPressostatoObb") And _pSection.UN = 1 Or xActivateFields("bSauter") And xActivateFields("bPressostatoObb1") And _pSection.UN = 2) Then '"Flussostato/i Ventilatore Consensi"
+            If (_pSection.UN = manageUnit.One And xActivateFields("bPressostatoFanAM")) Or (_pSection.UN = manageUnit.Two And xActivateFields("bPressostatoFanAR") Or xActivateFields("bSauter") And xActivateFields("bPressostatoObb") And _pSection.UN = manageUnit.One Or xActivateFields("bSauter") And xActivateFields("bPressostatoObb1") And _pSection.UN = manageUnit.Two) Then '"Flussostato/i Ventilatore Consensi"
                 ' Reached when the section is supply with bPressostatoFanAM, return with
                 ' bPressostatoFanAR, or bSauter with the mandatory switch flag for that side. And
                 ' binds tighter than Or, and all flags are evaluated.
@@ -247,11 +247,11 @@ Partial Public Class MyMSR
                 'aggiungo informazioni
                 Dim NewActuator As New Actuator
 
-                If _pSection.UN = 1 Then
+                If _pSection.UN = manageUnit.One Then
                     myQE.AddActiveIO("DI", "Flussostato Ventilatore Mandata")
                     NewActuator.AddActiveIO("Flussostato Ventilatore Mandata")
                     NewActuator.ActuatorSetType("PressostatoFanMandata")
-                ElseIf _pSection.UN = 2 Then
+                ElseIf _pSection.UN = manageUnit.Two Then
                     myQE.AddActiveIO("DI", "Flussostato Ventilatore Ripresa")
                     NewActuator.AddActiveIO("Flussostato Ventilatore Ripresa")
                     NewActuator.ActuatorSetType("PressostatoFanRipresa")
@@ -268,7 +268,7 @@ Partial Public Class MyMSR
                 strReturnCode += GetDirectCode("Nr1 AOperFanDaProc", _pSection, "IO", 1, "", -1, "", False, "value")
                 strVentilAggiuntivo = ": Velocità Fissa (dal Controllore)"
                 strStatoFunzFan = " Velocità Fissa (dal Controllore)"
-            ElseIf (xActivateFields("bFixSpeedMan") = True And _pSection.UN = 1) Or (xActivateFields("bFixSpeedRip") = True And _pSection.UN = 2) Then
+            ElseIf (xActivateFields("bFixSpeedMan") = True And _pSection.UN = manageUnit.One) Or (xActivateFields("bFixSpeedRip") = True And _pSection.UN = manageUnit.Two) Then
                 strReturnCode += GetDirectCode("Nr1 AOperFanDaProc", _pSection, "IO", 1, "", -1, "", False, "value")
                 strVentilAggiuntivo = ": Velocità Fissa (dal Controllore)"
                 strStatoFunzFan = " Velocità Fissa (dal Controllore)"
@@ -280,7 +280,7 @@ Partial Public Class MyMSR
                 strStatoFunzFan = " Velocità manuale (dal Potenziomentro Esterno)"
                 ' Added only once per panel, although several fan sections may ask for it.
                 If Not myQE.Accessories.Contains("Per il montaggio dei potenziometri, prevedere forature e cablaggi sulla controporta interna") Then myQE.AddAccessories("Per il montaggio dei potenziometri, prevedere forature e cablaggi sulla controporta interna")
-            ElseIf (xActivateFields("bHandSpeedPotMan") = True And _pSection.UN = 1) Or (xActivateFields("bHandSpeedPotRip") = True And _pSection.UN = 2) Then 'Trasduttore di posizione Mandata + Accessorio potenziometro"
+            ElseIf (xActivateFields("bHandSpeedPotMan") = True And _pSection.UN = manageUnit.One) Or (xActivateFields("bHandSpeedPotRip") = True And _pSection.UN = manageUnit.Two) Then 'Trasduttore di posizione Mandata + Accessorio potenziometro"
                 strReturnCode += GetDirectCode("", _pSection, "SondeTrasduttori", 1, "Trasduttore di posizione", -1, "", False, "value")
                 strStatoFunzFan = " Velocità manuale (dal Potenziomentro Esterno)"
                 myQE.AddAccessories("Settaggio Ventilatore/i " & strTipoFan & ": Velocità manuale (dal Potenziomentro Esterno)")
@@ -295,9 +295,9 @@ Partial Public Class MyMSR
                 blnActuator = True
             ElseIf xActivateFields("bConstantInChannelRav") = True Or xActivateFields("bConstantInEnvironmentRav") = True Then
                 blnActuator = True
-            ElseIf (xActivateFields("bConstantAirflowMan") = True Or xActivateFields("bConstantInChannelMan") = True Or xActivateFields("bConstantInEnvironmentMan") = True) And _pSection.UN = 1 Then
+            ElseIf (xActivateFields("bConstantAirflowMan") = True Or xActivateFields("bConstantInChannelMan") = True Or xActivateFields("bConstantInEnvironmentMan") = True) And _pSection.UN = manageUnit.One Then
                 blnActuator = True
-            ElseIf (xActivateFields("bConstantAirflowRip") = True Or xActivateFields("bConstantInChannelRip") = True Or xActivateFields("bConstantInEnvironmentRip") = True) And _pSection.UN = 2 Then
+            ElseIf (xActivateFields("bConstantAirflowRip") = True Or xActivateFields("bConstantInChannelRip") = True Or xActivateFields("bConstantInEnvironmentRip") = True) And _pSection.UN = manageUnit.Two Then
                 blnActuator = True
             End If
 
@@ -312,9 +312,9 @@ Partial Public Class MyMSR
                 ' instead of a transducer sized on dblDeltaP.
                 If xActivateFields("bConstantInEnvironment") = True Or xActivateFields("bConstantInEnvironmentRav") = True Then
                     tmpCD = False
-                ElseIf (xActivateFields("bConstantInEnvironmentMan") = True And _pSection.UN = 1) Then
+                ElseIf (xActivateFields("bConstantInEnvironmentMan") = True And _pSection.UN = manageUnit.One) Then
                     tmpCD = False
-                ElseIf (xActivateFields("bConstantInEnvironmentRip") = True And _pSection.UN = 2) Then
+                ElseIf (xActivateFields("bConstantInEnvironmentRip") = True And _pSection.UN = manageUnit.Two) Then
                     tmpCD = False
                 End If
 
@@ -367,11 +367,11 @@ Partial Public Class MyMSR
                             bIsConstantAirFlow = True
                             strVentilAggiuntivo = " Portata Costante"
                             strStatoFunzFan = " Portata Costante"
-                        ElseIf xActivateFields("bConstantAirflowMan") = True And _pSection.UN = 1 Then
+                        ElseIf xActivateFields("bConstantAirflowMan") = True And _pSection.UN = manageUnit.One Then
                             bIsConstantAirFlow = True
                             strVentilAggiuntivo = " Portata Costante"
                             strStatoFunzFan = " Portata Costante"
-                        ElseIf xActivateFields("bConstantAirflowRip") = True And _pSection.UN = 2 Then
+                        ElseIf xActivateFields("bConstantAirflowRip") = True And _pSection.UN = manageUnit.Two Then
                             bIsConstantAirFlow = True
                             strVentilAggiuntivo = " Portata Costante"
                             strStatoFunzFan = " Portata Costante"
@@ -425,10 +425,10 @@ Partial Public Class MyMSR
                 ' Fires whenever a mode text is set. In the EC path this can still be the
                 ' fixed-speed text from above.
                 If Not strVentilAggiuntivo = "" Or strVentilAggiuntivo = ": Velocità Fissa (dal Controllore)" Then
-                    If _pSection.UN = 1 Then
+                    If _pSection.UN = manageUnit.One Then
                         myQE.AddActiveIO("AI", "Trasduttore Differenziale Mandata" & strVentilAggiuntivo)
                         PID(PID.Count - 1).AddActiveIO("Trasduttore Differenziale Mandata" & strVentilAggiuntivo)
-                    ElseIf _pSection.UN = 2 Then
+                    ElseIf _pSection.UN = manageUnit.Two Then
                         myQE.AddActiveIO("AI", "Trasduttore Differenziale Ripresa" & strVentilAggiuntivo)
                         PID(PID.Count - 1).AddActiveIO("Trasduttore Differenziale Ripresa" & strVentilAggiuntivo)
                     End If
@@ -437,7 +437,7 @@ Partial Public Class MyMSR
             End If
 
             'tipo, uno solo
-            If xActivateFields("bAirQuality") = True Or xActivateFields("bAirQualityRav") = True Or (xActivateFields("bAirQualityRip") = True And _pSection.UN = 2) Or (xActivateFields("bAirQualityMan") = True And _pSection.UN = 1) Then
+            If xActivateFields("bAirQuality") = True Or xActivateFields("bAirQualityRav") = True Or (xActivateFields("bAirQualityRip") = True And _pSection.UN = manageUnit.Two) Or (xActivateFields("bAirQualityMan") = True And _pSection.UN = manageUnit.One) Then
                 strVentilAggiuntivo = ": In Base alla Qualità dell'Aria"
                 strStatoFunzFan = " In Base alla Qualità dell'Aria"
             End If
@@ -493,18 +493,18 @@ Partial Public Class MyMSR
 
             ' Unlike the single-fan branch, the Sauter mandatory-switch flags are not considered
             ' here.
-            If (_pSection.UN = 1 And xActivateFields("bPressostatoFanAM")) Or (_pSection.UN = 2 And xActivateFields("bPressostatoFanAR")) Then '"Flussostato/i Ventilatore Consensi"
+            If (_pSection.UN = manageUnit.One And xActivateFields("bPressostatoFanAM")) Or (_pSection.UN = manageUnit.Two And xActivateFields("bPressostatoFanAR")) Then '"Flussostato/i Ventilatore Consensi"
                 strReturnCode += GetDirectCode("", _pSection, "SondeTrasduttori", 1, "Pressostato differenziale aria", 100, "compreso", True, "value")
                 strReturnCode += GetDirectCode("", _pSection, "SondeTrasduttori", 1, "Pressostato differenziale aria", 100, "compreso", True, "value")
                 Dim NewActuator2 As New Actuator
                 NewActuator2.ActuatorSetType("FlussostatoDTestaVentilante")
 
-                If _pSection.UN = 1 Then
+                If _pSection.UN = manageUnit.One Then
                     myQE.AddActiveIO("DI", "Flussostato Ventilatore Mandata")
                     NewActuator2.AddActiveIO("Flussostato Ventilatore Mandata")
                 End If
 
-                If _pSection.UN = 2 Then
+                If _pSection.UN = manageUnit.Two Then
                     myQE.AddActiveIO("DI", "Flussostato Ventilatore Ripresa")
                     NewActuator2.AddActiveIO("Flussostato Ventilatore Ripresa")
                 End If
@@ -718,7 +718,7 @@ Partial Public Class MyMSR
             ' supply fans. Exit For keeps it to one code per call.
             For j As Integer = 0 To UTA.Count - 1
                 Dim sec As xSection = UTA(j)
-                If sec.lastSE = True And sec.UN = 1 And _pSection.UN = 1 Then
+                If sec.lastSE = True And sec.UN = manageUnit.One And _pSection.UN = manageUnit.One Then
                     If bIsCerPTO Then
                         strReturnCode += GetDirectCode("PosInvFuoriQe", sec, "QE", 1, "", -1, "", False, "value")
                         myQE.AddAccessories("Posizionamento Inverter\s all'esterno del Quadro Elettrico")
@@ -761,9 +761,9 @@ Partial Public Class MyMSR
         End If
 
         ' Supply sections pass 6 and return sections pass 0. Any other UN adds no box feature.
-        If _pSection.UN = 1 Then
+        If _pSection.UN = manageUnit.One Then
             myQE.AddBoxFeature(6, dblKwMotoreFanMandata, dblQEPow, Not bIsCerPTO)
-        ElseIf _pSection.UN = 2 Then
+        ElseIf _pSection.UN = manageUnit.Two Then
             myQE.AddBoxFeature(0, dblKwMotoreFanMandata, dblQEPow, Not bIsCerPTO)
         End If
 

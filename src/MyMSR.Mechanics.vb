@@ -32,7 +32,7 @@ Partial Public Class MyMSR
             Dim numbSE As Integer = CType(vSe(index), Integer)
             Dim uhXsection As New xSection
 
-            uhXsection.UN = 1
+            uhXsection.UN = manageUnit.One
             uhXsection.name = InMaker.GetValue("SE" + numbSE.ToString + ".OUT.classkz").ToString.Trim
             uhXsection.numberSection = numbSE
             uhXsection.length = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.length")).ToString.Trim
@@ -144,9 +144,9 @@ Partial Public Class MyMSR
                                 Case "ABB", "INVT"
                                 Case Else
                                     Select Case SistemaAircalc.idLanguage
-                                        Case 0
+                                        Case LanguageSelection.Italiano
                                             criticalErrorString = "L'inverter selezionato non è gestito dalla regolazione. Scegliere ABB o INVT"
-                                        Case 3
+                                        Case LanguageSelection.French
                                             criticalErrorString = "Aucun variateur de fréquence sélectionné. Veuillez sélectionner ABB ou INVT s’il vous plait."
                                         Case Else
                                             criticalErrorString = "Please note the inverter drive selected is currently not managed. Please select ABB or INVT"
@@ -223,7 +223,7 @@ Partial Public Class MyMSR
                 Dim numbSE As Integer = CType(flowDoublevSe(index), Integer)
                 Dim uhXsection As New xSection
 
-                uhXsection.UN = 2
+                uhXsection.UN = manageUnit.Two
                 uhXsection.name = InMaker.GetValue("SE" + numbSE.ToString + ".OUT.classkz").ToString.Trim
                 uhXsection.numberSection = numbSE
                 uhXsection.length = (InMaker.GetValue("SE" + numbSE.ToString + ".OUT.length")).ToString.Trim
@@ -404,9 +404,9 @@ Partial Public Class MyMSR
             criticalError = True
 
             Select Case SistemaAircalc.idLanguage
-                Case 0
+                Case LanguageSelection.Italiano
                     criticalErrorString = "La serranda di bypass in questa posizione non è gestita. Cambiare la configurazione"
-                Case 3
+                Case LanguageSelection.French
                     criticalErrorString = "Cette position de registre de by-pass sélectionné n’est pas correcte. Changer la configuration."
                 Case Else
                     criticalErrorString = "The current bypass damper selection is not currently managed. Please change the selection criteria"

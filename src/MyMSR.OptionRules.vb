@@ -135,7 +135,7 @@ Partial Public Class MyMSR
 
             ' Throughout, UN 1 sections drive the Mandata and AE options and UN 2 sections drive
             ' the Ripresa ones. bSondaHumAE follows bCarel in both directions.
-            If oSection.UN = 1 Then
+            If oSection.UN = manageUnit.One Then
                 xActivateFields("bSondaTempAM") = True
                 xActivateFields("bSondaHumAM ") = True
                 xActivateFields("bSondaTempAE") = True
@@ -203,7 +203,7 @@ Partial Public Class MyMSR
 
 
                             ' baActiveNum and countComponentBA count only coils in UN 1 sections.
-                            If oSection.UN = 1 Then baActiveNum = baActiveNum + 1
+                            If oSection.UN = manageUnit.One Then baActiveNum = baActiveNum + 1
                             baWantCooling = True
 
 
@@ -236,7 +236,7 @@ Partial Public Class MyMSR
                                     If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then xActivateFields("bRaccMontati1") = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             ElseIf countComponentBA = 1 Then
 
@@ -246,7 +246,7 @@ Partial Public Class MyMSR
                                     baChilledWantAndWaterActive = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                                 ' A second CH1 takes over the antifreeze and freeze probe role
                                 ' only when the first coil did not, that is, when antiFreeze and
@@ -283,7 +283,7 @@ Partial Public Class MyMSR
                                     If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then xActivateFields("bRaccMontati3") = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             ElseIf countComponentBA = 3 Then
 
@@ -293,7 +293,7 @@ Partial Public Class MyMSR
                                     baCeeElActive = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
 
                                 If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then
@@ -333,7 +333,7 @@ Partial Public Class MyMSR
 
                             End If
 
-                            If oSection.UN = 1 Then baActiveNum = baActiveNum + 1
+                            If oSection.UN = manageUnit.One Then baActiveNum = baActiveNum + 1
                             baWantCooling = False
 
 
@@ -365,7 +365,7 @@ Partial Public Class MyMSR
                                     If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then xActivateFields("bRaccMontati1") = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             ElseIf countComponentBA = 1 Then
 
@@ -380,7 +380,7 @@ Partial Public Class MyMSR
                                     If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then xActivateFields("bRaccMontati2") = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             ElseIf countComponentBA = 2 Then
 
@@ -395,7 +395,7 @@ Partial Public Class MyMSR
                                     If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then xActivateFields("bRaccMontati3") = True
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             ElseIf countComponentBA = 3 Then
 
@@ -409,7 +409,7 @@ Partial Public Class MyMSR
                                 If O.GetValue("CO" & ComponentNumber & ".OUT.conin") <= 65 Then
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             End If
 
@@ -432,14 +432,14 @@ Partial Public Class MyMSR
                                 firstSequenceBA = False
                             End If
 
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bPressostatoObb") = True
-                            ElseIf oSection.UN = 2 Then
+                            ElseIf oSection.UN = manageUnit.Two Then
                                 xActivateFields("bPressostatoObb1") = True
 
                             End If
 
-                            If oSection.UN = 1 Then baActiveNum = baActiveNum + 1
+                            If oSection.UN = manageUnit.One Then baActiveNum = baActiveNum + 1
                             baWantCooling = True
 
                             If countComponentBA = 0 Then
@@ -458,7 +458,7 @@ Partial Public Class MyMSR
                                     End If
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 1 Then
                                 baChilledWantAndWaterActive = True
                                 If baCondensingWantodeActive = False Then
@@ -480,7 +480,7 @@ Partial Public Class MyMSR
 
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 2 Then
                                 baSurriscaldataWantodeActive = True
                                 If baCondensingWantodeActive = False Then
@@ -496,7 +496,7 @@ Partial Public Class MyMSR
 
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 3 Then
 
                                 baCeeElActive = True
@@ -514,7 +514,7 @@ Partial Public Class MyMSR
 
                                 End If
 
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             End If
 
                             baCooling = True
@@ -541,21 +541,21 @@ Partial Public Class MyMSR
                             End If
 
 
-                            If oSection.UN = 1 Then baActiveNum = baActiveNum + 1
+                            If oSection.UN = manageUnit.One Then baActiveNum = baActiveNum + 1
                             baWantCooling = True
 
                             If countComponentBA = 0 Then
                                 antiFreeze = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 1 Then
                                 baChilledWantAndWaterActive = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 2 Then
                                 baSurriscaldataWantodeActive = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 3 Then
                                 baCeeElActive = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             End If
 
 
@@ -570,10 +570,10 @@ Partial Public Class MyMSR
                             warningAllert = True
 
                             Select Case SistemaAircalc.idLanguage
-                                Case 0
+                                Case LanguageSelection.Italiano
 
                                     warningString = "Le batterie a condensazione NON sono gestite nella regolazione"
-                                Case 3
+                                Case LanguageSelection.French
                                     warningString = "Les batteries à condensation ne sont PAS gérées dans la réglementation"
 
                                 Case Else
@@ -587,12 +587,12 @@ Partial Public Class MyMSR
                                 firstSequenceBA = False
                             End If
 
-                            If oSection.UN = 1 Then baActiveNum = baActiveNum + 1
+                            If oSection.UN = manageUnit.One Then baActiveNum = baActiveNum + 1
                             baWantCooling = False
 
                             ' CK2 takes a position in the count but sets none of the sequence
                             ' flags read by the checks after the loop.
-                            If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                            If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
 
                             baCooling = False
 
@@ -607,29 +607,29 @@ Partial Public Class MyMSR
                                 firstSequenceBA = False
                             End If
 
-                            If oSection.UN = 1 Then baActiveNum = baActiveNum + 1
+                            If oSection.UN = manageUnit.One Then baActiveNum = baActiveNum + 1
 
                             baWantCooling = True
 
                             If countComponentBA = 0 Then
                                 antiFreeze = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 1 Then
                                 baChilledWantAndWaterActive = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 2 Then
                                 baSurriscaldataWantodeActive = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             ElseIf countComponentBA = 3 Then
                                 baCeeElActive = True
-                                If oSection.UN = 1 Then countComponentBA = countComponentBA + 1
+                                If oSection.UN = manageUnit.One Then countComponentBA = countComponentBA + 1
                             End If
 
                             baCooling = True
 
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bPressostatoObb") = True
-                            ElseIf oSection.UN = 2 Then
+                            ElseIf oSection.UN = manageUnit.Two Then
                                 xActivateFields("bPressostatoObb1") = True
 
                             End If
@@ -659,7 +659,7 @@ Partial Public Class MyMSR
                                     xActivateFields("bDamperE") = True
                                     flowAriE = O.GetValue("OP" & O.GetValue("SC" & ncDamper & ".pid") & ".OUT.airflow")
 
-                                ElseIf oSection.lastSE And oSection.UN = 1 Or oSection.firstSE And oSection.UN = 2 Or O.GetValue("OP" & O.GetValue("SC" & ncDamper & ".pid") & ".OUT.airtyp") = 4 Then
+                                ElseIf oSection.lastSE And oSection.UN = manageUnit.One Or oSection.firstSE And oSection.UN = manageUnit.Two Or O.GetValue("OP" & O.GetValue("SC" & ncDamper & ".pid") & ".OUT.airtyp") = 4 Then
                                     xActivateFields("bDamperMR") = True
 
                                     ' bDamperAE only reflects dampers already processed, so an AE
@@ -753,9 +753,9 @@ Partial Public Class MyMSR
                             If O.GetValue("SC" & ncDamper & ".INP.internal") = 0 AndAlso O.GetValue("SC" & ncDamper & ".INP.apos") = 1 Then
                                 criticalError = True
                                 Select Case SistemaAircalc.idLanguage
-                                    Case 0
+                                    Case LanguageSelection.Italiano
                                         criticalErrorString = "Serranda esterna con perno interno non è possibile.Selezionare il perno esterno."
-                                    Case 3
+                                    Case LanguageSelection.French
                                         criticalErrorString = "Il n'est pas possible d'avoir un volet roulant extérieur avec un pivot interne. Sélectionner la goupille externe du volet roulant! "
                                     Case Else
                                         criticalErrorString = "External damper with internal shaft is not possible! Select external shaft!"
@@ -777,9 +777,9 @@ Partial Public Class MyMSR
                             If O.GetValue("SC" & ncDamper & ".INP.internal") = 0 AndAlso O.GetValue("SC" & ncDamper & ".INP.apos") = 1 Then
                                 criticalError = True
                                 Select Case SistemaAircalc.idLanguage
-                                    Case 0
+                                    Case LanguageSelection.Italiano
                                         criticalErrorString = "Serranda esterna con perno interno non è possibile.Selezionare il perno esterno."
-                                    Case 3
+                                    Case LanguageSelection.French
                                         criticalErrorString = "Il n'est pas possible d'avoir un volet roulant extérieur avec un pivot interne. Sélectionner la goupille externe du volet roulant! "
                                     Case Else
                                         criticalErrorString = "External damper with internal shaft is not possible! Select external shaft!"
@@ -798,9 +798,9 @@ Partial Public Class MyMSR
 
 
                                 Select Case SistemaAircalc.idLanguage
-                                    Case 0
+                                    Case LanguageSelection.Italiano
                                         criticalErrorString = "Serranda esterna con perno interno non è possibile.Selezionare il perno esterno."
-                                    Case 3
+                                    Case LanguageSelection.French
                                         criticalErrorString = "Il n'est pas possible d'avoir un volet roulant extérieur avec un pivot interne. Sélectionner la goupille externe du volet roulant! "
                                     Case Else
                                         criticalErrorString = "External damper with internal shaft is not possible! Select external shaft!"
@@ -852,9 +852,9 @@ Partial Public Class MyMSR
                                 If fabid = "103" Then
                                     criticalError = True
                                     Select Case SistemaAircalc.idLanguage
-                                        Case 0
+                                        Case LanguageSelection.Italiano
                                             criticalErrorString = "MSR non disponibile con Condair. Cambiare fornitore dell'umidificatore."
-                                        Case 3
+                                        Case LanguageSelection.French
                                             criticalErrorString = "MSR non disponible avec Condair. Changer de fournisseur d'humidificateurs."
                                         Case Else
                                             criticalErrorString = "MSR not available with Condair. Change humidifier supplier."
@@ -901,33 +901,33 @@ Partial Public Class MyMSR
 
                             End If
 
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bPressostatoObb") = True
-                            ElseIf oSection.UN = 2 Then
+                            ElseIf oSection.UN = manageUnit.Two Then
                                 xActivateFields("bPressostatoObb1") = True
 
                             End If
 
 
                         Case "CFT", "CFH", "CFA", "CFTH"
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bFiltroMandata") = True
-                            ElseIf oSection.UN = 2 Then
+                            ElseIf oSection.UN = manageUnit.Two Then
                                 xActivateFields("bFiltroRipresa") = True
                             End If
                         Case "CFK"
                             ' CFK counts as a filter only when mtpid is 36.
                             If O.GetValue("CO" & ComponentNumber & ".OUT.mtpid") = 36 Then
-                                If oSection.UN = 1 Then
+                                If oSection.UN = manageUnit.One Then
                                     xActivateFields("bFiltroMandata") = True
-                                ElseIf oSection.UN = 2 Then
+                                ElseIf oSection.UN = manageUnit.Two Then
                                     xActivateFields("bFiltroRipresa") = True
                                 End If
                             End If
                         Case "CFE"
                             xActivateFields("bNeutro") = True
 
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bPressostatoObb") = True
                             End If
                         Case "CPT", "CPTD"
@@ -1017,9 +1017,9 @@ Partial Public Class MyMSR
                                 criticalError = True
 
                                 Select Case SistemaAircalc.idLanguage
-                                    Case 0
+                                    Case LanguageSelection.Italiano
                                         criticalErrorString = "Recuperatore rotativo: selezionare variabile 'controllo tipo' --> velocità costante o variabile"
-                                    Case 3
+                                    Case LanguageSelection.French
                                         criticalErrorString = "Échangeur de chaleur rotatif : Choisissez le type de contrôle --> vitesse constante ou vitesse variable"
                                     Case Else
                                         criticalErrorString = "Rotary heat exchanger: Choose control type --> constant speed or variable speed"
@@ -1065,9 +1065,9 @@ Partial Public Class MyMSR
 
                                     warningAllert = True
                                     Select Case SistemaAircalc.idLanguage
-                                        Case 0
+                                        Case LanguageSelection.Italiano
                                             warningString = "Controllare i dati del controllore del recuperatore. Possibile presenza del Neutro!"
-                                        Case 3
+                                        Case LanguageSelection.French
                                             warningString = "Vérifiez les données du contrôleur d'échange thermique. Présence possible du Neutre"
                                         Case Else
                                             warningString = "Check the data of the heat exchange controller. Possible presence of the Neutral"
@@ -1132,9 +1132,9 @@ Partial Public Class MyMSR
                             xActivateFields("bConstantAirflowQ") = True
 
 
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 codeKFanVe = True
-                            ElseIf oSection.UN = 2 Then
+                            ElseIf oSection.UN = manageUnit.Two Then
                                 codeKFanVr = True
                             End If
 
@@ -1143,10 +1143,10 @@ Partial Public Class MyMSR
                             ' can be compared after the loop.
                             If doubleFlowUta = True Then
 
-                                If O.GetValue("CO" & ComponentNumber & ".INP.fsdesign") = 1 AndAlso oSection.UN = 1 Then
+                                If O.GetValue("CO" & ComponentNumber & ".INP.fsdesign") = 1 AndAlso oSection.UN = manageUnit.One Then
                                     codeKVe = True
                                 End If
-                                If O.GetValue("CO" & ComponentNumber & ".INP.fsdesign") = 1 AndAlso oSection.UN = 2 Then
+                                If O.GetValue("CO" & ComponentNumber & ".INP.fsdesign") = 1 AndAlso oSection.UN = manageUnit.Two Then
                                     codeKVr = True
                                 End If
                             Else
@@ -1162,9 +1162,9 @@ Partial Public Class MyMSR
 
                                         criticalError = True
                                         Select Case SistemaAircalc.idLanguage
-                                            Case 0
+                                            Case LanguageSelection.Italiano
                                                 criticalErrorString = "Ventilatori: Scegliere la modalità in parallelo oppure l'opzione Fail-Safe."
-                                            Case 3
+                                            Case LanguageSelection.French
                                                 criticalErrorString = "VENTILATEURS: Choisissez le mode parallèle ou l'option Fail-Safe."
                                             Case Else
                                                 criticalErrorString = "FANS: Choose parallel mode or option Fail-Safe"
@@ -1180,9 +1180,9 @@ Partial Public Class MyMSR
 
                                     criticalError = True
                                     Select Case SistemaAircalc.idLanguage
-                                        Case 0
+                                        Case LanguageSelection.Italiano
                                             criticalErrorString = "Ventilatori: Scegliere la modalità in parallelo oppure l'opzione Fail-Safe.(una delle due scelte) "
-                                        Case 3
+                                        Case LanguageSelection.French
                                             criticalErrorString = "VENTILATEURS: Choisissez le mode parallèle ou l'option Fail-Safe.(un des deux choix)"
                                         Case Else
                                             criticalErrorString = "FANS: Choose parallel mode or option Fail-Safe.(one of two choices)"
@@ -1198,9 +1198,9 @@ Partial Public Class MyMSR
                                 criticalError = True
                                 Select Case SistemaAircalc.idLanguage
 
-                                    Case 0
+                                    Case LanguageSelection.Italiano
                                         criticalErrorString = "Il k factor del ventilatore non è definito. Contattare l'ufficio tecnico."
-                                    Case 3
+                                    Case LanguageSelection.French
                                         criticalErrorString = "Le factor K du ventilateur n’est pas défini. Contacter le dpt technique."
                                     Case Else
                                         criticalErrorString = "The fan K factor is undefined. Please contact the factory."
@@ -1222,10 +1222,10 @@ Partial Public Class MyMSR
                             ' is seen, every later fan in the unit sees the flag still set when
                             ' the inverter options are chosen.
                             If O.GetValue("CO" & numeroComp & ".OUT.ecmot") = 1 Or O.GetValue("CO" & numeroComp & ".OUT.ecmot") = 3 Then
-                                If oSection.UN = 1 Then
+                                If oSection.UN = manageUnit.One Then
                                     isEcVe = True
 
-                                ElseIf oSection.UN = 2 Then
+                                ElseIf oSection.UN = manageUnit.Two Then
                                     isEcVr = True
                                 End If
                             End If
@@ -1237,9 +1237,9 @@ Partial Public Class MyMSR
                                 xActivateFields("bPlugFanMan") = False
                                 xActivateFields("bPlugFanRip") = False
 
-                                If oSection.UN = 1 Then
+                                If oSection.UN = manageUnit.One Then
                                     xActivateFields("bPressostatoFanMandata") = True
-                                ElseIf oSection.UN = 2 Then
+                                ElseIf oSection.UN = manageUnit.Two Then
                                     xActivateFields("bPressostatoFanRipresa") = True
 
                                 End If
@@ -1259,13 +1259,13 @@ Partial Public Class MyMSR
                             Else
 
                                 If xActivateFields("bSauter") = True Then
-                                    If oSection.UN = 1 Then
+                                    If oSection.UN = manageUnit.One Then
                                         xActivateFields("bPlugFanMan") = True
                                         xActivateFields("bPressostatoFanMandata") = False
                                         If isEcVe = True And (isPresenceFreq = True) Then xActivateFields("bInvWithEcMan") = True
                                         If (isEcVe = True) Then xActivateFields("bInvWithEcMan") = True
 
-                                    ElseIf oSection.UN = 2 Then
+                                    ElseIf oSection.UN = manageUnit.Two Then
                                         xActivateFields("bPlugFanRip") = True
 
                                         If (isEcVr = True) And (isPresenceFreq = True) Then xActivateFields("bInvWithEcRip") = True
@@ -1288,7 +1288,7 @@ Partial Public Class MyMSR
 
                                 If isPresenceFreq = True Then
 
-                                    If oSection.UN = 1 And isEcVe = False Then
+                                    If oSection.UN = manageUnit.One And isEcVe = False Then
 
                                         Dim numeroFreq As Integer = oSection.NumberOfComponentOf("Frequency controler")
 
@@ -1298,7 +1298,7 @@ Partial Public Class MyMSR
 
                                         End If
 
-                                    ElseIf oSection.UN = 2 And isEcVr = False Then
+                                    ElseIf oSection.UN = manageUnit.Two And isEcVr = False Then
 
                                         Dim numeroFreq As Integer = oSection.NumberOfComponentOf("Frequency controler")
 
@@ -1325,11 +1325,11 @@ Partial Public Class MyMSR
                             xActivateFields("bCentrifugal") = True
 
                             If xActivateFields("bCarel") = True Then
-                                If oSection.UN = 1 Then
+                                If oSection.UN = manageUnit.One Then
                                     xActivateFields("bPressostatoFanMandata") = True
                                 End If
 
-                                If oSection.UN = 2 Then
+                                If oSection.UN = manageUnit.Two Then
                                     xActivateFields("bPressostatoFanRipresa") = True
                                 End If
 
@@ -1348,9 +1348,9 @@ Partial Public Class MyMSR
                                 criticalError = True
                                 Select Case SistemaAircalc.idLanguage
 
-                                    Case 0
+                                    Case LanguageSelection.Italiano
                                         criticalErrorString = "Il k factor del ventilatore non è definito. Contattare l'ufficio tecnico."
-                                    Case 3
+                                    Case LanguageSelection.French
                                         criticalErrorString = "Le factor K du ventilateur n’est pas défini. Contacter le dpt technique."
                                     Case Else
                                         criticalErrorString = "The fan K factor is undefined. Please contact the factory."
@@ -1379,14 +1379,14 @@ Partial Public Class MyMSR
 
                             xActivateFields("bAirKnight") = True
                             xActivateFields("bNeutro") = True
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bPressostatoObb") = True
                             End If
 
                         Case "UVSTICK"
 
                             xActivateFields("bNeutro") = True
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 xActivateFields("bPressostatoObb") = True
                             End If
 
@@ -1404,9 +1404,9 @@ Partial Public Class MyMSR
 
                             ' freqControl and freqControlRip are read only by the centrifugal
                             ' bNoERP check after the loop.
-                            If oSection.UN = 1 Then
+                            If oSection.UN = manageUnit.One Then
                                 freqControl = True
-                            ElseIf oSection.UN = 2 Then
+                            ElseIf oSection.UN = manageUnit.Two Then
                                 freqControlRip = True
 
                             End If
@@ -1431,9 +1431,9 @@ Partial Public Class MyMSR
                 If xActivateFields("bOnOffConMollaSerrandaBY") = True Or xActivateFields("bOnOffSenzaMollaSerrandaBY") = True Then
                     criticalError = True
                     Select Case SistemaAircalc.idLanguage
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "Configurazione con serranda bypass interna e serranda bypass esterna possibile solo se non e' selezionato il servocomando."
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "La configuration avec un registre de dérivation interne et un registre de dérivation externe n'est possible que si aucun servomoteur n'est sélectionné."
                         Case Else
                             criticalErrorString = "The configuration with both the internal bypass damper and the external bypass damper is available only when no actuator is selected."
@@ -1599,9 +1599,9 @@ Partial Public Class MyMSR
             If xActivateFields("bSerrRic") = False Then
 
                 Select Case SistemaAircalc.idLanguage
-                    Case 0
+                    Case LanguageSelection.Italiano
                         criticalErrorString = "Serranda di ricircolo obbligatoria con recupero parziale"
-                    Case 3
+                    Case LanguageSelection.French
                         criticalErrorString = "Registre de recirculation obligatiore avec la récupération à débit d'air partiel"
                     Case Else
                         criticalErrorString = "Recirculation damper requires with partial heat recovery"
@@ -1643,9 +1643,9 @@ Partial Public Class MyMSR
 
                     Select Case SistemaAircalc.idLanguage
 
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "La sequenza delle batterie non gestita con Carel"
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "La séquence de batterie n'est pas gérée avec Carel"
                         Case Else
                             criticalErrorString = "The sequence of battery not allowed with Carel"
@@ -1679,9 +1679,9 @@ Partial Public Class MyMSR
                 If xActivateFields("bSoloPotenza") = False Then
                     criticalError = True
                     Select Case SistemaAircalc.idLanguage
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "Non è possibile gestire due batterie fredde consecutive. Disponibile solo ID0000 con opzione sola potenza"
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "Avec deux batteries froides il est obligatoire de choisir « seulement puissance » sur la question « ID0000 : Spécification du tableau électrique »."
                         Case Else
                             criticalErrorString = "Dual cooling coil is only currently possible with Electrical Panel Specification (ID0000). Please change ID0000 to Power Only."
@@ -1700,9 +1700,9 @@ Partial Public Class MyMSR
                 If xActivateFields("bSoloPotenza") = False Then
 
                     Select Case SistemaAircalc.idLanguage
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "La sequenza delle batterie non gestita con Carel"
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "La séquence de batterie n'est pas gérée avec Carel"
                         Case Else
                             criticalErrorString = "The sequence of battery not allowed with Carel"
@@ -1737,9 +1737,9 @@ Partial Public Class MyMSR
 
                     criticalError = True
                     Select Case SistemaAircalc.idLanguage
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "La regolazione non gestisce più di 3 batterie. Contattare l'ufficio tecnico."
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "Le contrôle MSR ne permet de gérer qu’un nombre maximale de 3 batteries. Contacter le dpt technique."
                         Case Else
                             criticalErrorString = "MSR controls does not yet allow more than 3 coils. Please contact the factory."
@@ -1756,9 +1756,9 @@ Partial Public Class MyMSR
             If xActivateFields("bSoloPotenza") = False Then
 
                 Select Case SistemaAircalc.idLanguage
-                    Case 0
+                    Case LanguageSelection.Italiano
                         criticalErrorString = "La sequenza delle batterie non gestita con Carel"
-                    Case 3
+                    Case LanguageSelection.French
                         criticalErrorString = "La séquence de batterie n'est pas gérée avec Carel"
                     Case Else
                         criticalErrorString = "The sequence of battery not allowed with Carel"
@@ -1778,9 +1778,9 @@ Partial Public Class MyMSR
             criticalError = True
 
             Select Case SistemaAircalc.idLanguage
-                Case 0
+                Case LanguageSelection.Italiano
                     criticalErrorString = "Fan fail-safe non abilitato con Sauter. Cambiare marca o selezionare funzionamento in parallelo."
-                Case 3
+                Case LanguageSelection.French
                     criticalErrorString = "Fan fail-safe n'est pas activée chez Sauter. Changez de marque ou sélectionnez le mode parallèle."
                 Case Else
                     criticalErrorString = "Fan fail-safe not enabled with Sauter. Change brands or select parallel mode."
@@ -1797,9 +1797,9 @@ Partial Public Class MyMSR
                     criticalError = True
 
                     Select Case SistemaAircalc.idLanguage
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "Fan fail-safe: Scegliere la stessa opzione in entrambi i flussi."
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "Fan fail-safe: Choisissez la même option dans les deux flux."
                         Case Else
                             criticalErrorString = "Fan fail-safe: Choose the same option in both flow."
@@ -1809,9 +1809,9 @@ Partial Public Class MyMSR
                     criticalError = True
 
                     Select Case SistemaAircalc.idLanguage
-                        Case 0
+                        Case LanguageSelection.Italiano
                             criticalErrorString = "Fan fail-safe: Scegliere la stessa opzione in entrambi i flussi."
-                        Case 3
+                        Case LanguageSelection.French
                             criticalErrorString = "Fan fail-safe: Choisissez la même option dans les deux flux."
                         Case Else
                             criticalErrorString = "Fan fail-safe: Choose the same option in both flow."
@@ -1851,10 +1851,10 @@ Partial Public Class MyMSR
             criticalError = True
 
             Select Case SistemaAircalc.idLanguage
-                Case 0
+                Case LanguageSelection.Italiano
                     criticalErrorString = "Per la prima batteria ad acqua surriscaldata è obbligatorio il telaio antigelo. " _
                         & "Aggiungere il telaio o abbassare la temperatura del fluido"
-                Case 3
+                Case LanguageSelection.French
                     criticalErrorString = "Pour la première batterie à eau surchauffée, le cadre antigel est obligatoire. " _
                         & "Ajouter le cadre antigel ou abaisser la température du liquide"
                 Case Else
@@ -1908,9 +1908,9 @@ Partial Public Class MyMSR
             criticalError = True
 
             Select Case SistemaAircalc.idLanguage
-                Case 0
+                Case LanguageSelection.Italiano
                     criticalErrorString = "Numero di serrande di ricircolo non consentito. Rivedere il progetto."
-                Case 3
+                Case LanguageSelection.French
                     criticalErrorString = "Nombre de registres de recirculation non autorisés. Revoir le projet."
                 Case Else
                     criticalErrorString = "Number of recirculation dampers not permitted. Review the project."
@@ -1951,9 +1951,9 @@ Partial Public Class MyMSR
                 warningAllert = True
 
                 Select Case SistemaAircalc.idLanguage
-                    Case 0
+                    Case LanguageSelection.Italiano
                         warningString = "Attenzione, ricircolo con portata costante potrebbe generare errori"
-                    Case 3
+                    Case LanguageSelection.French
                         warningString = "Attention : le recyclage à débit constant peut générer des erreurs."
                     Case Else
                         warningString = "Attention: recirculation with constant flow rate may generate errors."
@@ -1994,9 +1994,9 @@ Partial Public Class MyMSR
             ' This is the last message assigned, so a voltage error replaces any earlier critical
             ' error text.
             Select Case SistemaAircalc.idLanguage
-                Case 0
+                Case LanguageSelection.Italiano
                     criticalErrorString = "Errore voltaggio! Contattare ufficio tecnico."
-                Case 3
+                Case LanguageSelection.French
                     criticalErrorString = "Erreur de tension! Contactez le service technique."
                 Case Else
                     criticalErrorString = "Volt error! Contact Technical Department."

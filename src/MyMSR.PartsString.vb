@@ -22,10 +22,10 @@ Partial Public Class MyMSR
                 For Each mysec As xSection In UTA
                     If mysec.name = "VF" Then
 
-                        If mysec.UN = 1 Then
+                        If mysec.UN = manageUnit.One Then
                             xActivateFields("bPlugFanMan") = True
 
-                        ElseIf mysec.UN = 2 Then
+                        ElseIf mysec.UN = manageUnit.Two Then
                             xActivateFields("bPlugFanRip") = True
 
                         End If

@@ -83,7 +83,7 @@ Partial Public Class MyMSR
         ' 1500 gives 750. Integer assignment rounds odd halves.
         AHfirstHeight = AHfirstHeight / 2
         Dim fxsection As xSection = UTA.Item(0)
-        If fxsection.UN = 1 And fxsection.firstSE = True Then 'primo è la sezione vecchia
+        If fxsection.UN = manageUnit.One And fxsection.firstSE = True Then 'primo è la sezione vecchia
             Select Case fxsection.name
                 Case "PTD", "PTDF"
 
@@ -114,7 +114,7 @@ Partial Public Class MyMSR
                 Case "RT", "RTCF"
                     If UTA.Count > 1 Then
                         fxsection = UTA.Item(1)
-                        If fxsection.UN = 2 Then
+                        If fxsection.UN = manageUnit.Two Then
                             ' The message does not stop the calculation. The floor is still taken
                             ' from this second section.
                             MsgBox("NESSUNA SEZIONE di mandata dopo il recuperatore --> ERRORE")
@@ -136,7 +136,7 @@ Partial Public Class MyMSR
                     ' below zero.
                     Dim minAH As Integer = 0
                     For Each psection As xSection In UTA
-                        If psection.UN = 2 Then
+                        If psection.UN = manageUnit.Two Then
                             If Strings.Split(psection.initialPos, ",")(indexToUse) < minAH Then
                                 minAH = Strings.Split(psection.initialPos, ",")(indexToUse)
                             End If
@@ -208,7 +208,7 @@ Partial Public Class MyMSR
         ControlSectionBeforeOrAfter = False
         For i = 0 To UTA.Count - 1
             If _psection.numberSection = UTA(i).numberSection Then
-                If _psection.UN = 1 Then
+                If _psection.UN = manageUnit.One Then
                     'bisogna verificare se la precedente è una sezione particolare
                     If i - 1 >= 0 Then
                         Select Case UTA(i - 1).name

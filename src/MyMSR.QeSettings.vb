@@ -11,7 +11,7 @@ Partial Public Class MyMSR
         Dim numberSectionPreReheating As Integer = 0
 
         For Each xs As xSection In UTA
-            If (xs.UN = 2) Then
+            If (xs.UN = manageUnit.Two) Then
                 Continue For
             End If
             Select Case xs.name

@@ -26,7 +26,7 @@ Partial Public Class MyMSR
 
         For Each currentSection As xSection In UTA
             ' When several sections match, the last one wins.
-            If currentSection.lastSE AndAlso currentSection.UN = 1 Then
+            If currentSection.lastSE AndAlso currentSection.UN = manageUnit.One Then
                 sectionSEIN1 = currentSection
             End If
 
@@ -109,7 +109,7 @@ Partial Public Class MyMSR
                     ' Only the first matching branch applies, so one section adds at most one
                     ' switch or one pressure tap.
                     If doPressostato Then
-                        If xActivateFields("yesPressostatoFMandata") AndAlso currentSection.UN = 1 Then
+                        If xActivateFields("yesPressostatoFMandata") AndAlso currentSection.UN = manageUnit.One Then
                             sectionsCode &= FiltersCode(currentSection)
                             myQE.AddActiveIO("DI", "Pressostato Filtri Rinnovo-Mandata")
                             numbPressFiltriMandata = numbPressFiltriMandata + 1 'incremento il numeratore
@@ -119,7 +119,7 @@ Partial Public Class MyMSR
                             pressFiltriMand.ActuatorSetPositionOnCO(0)
                             pressFiltriMand.AddActiveIO("Pressostato Filtri Rinnovo-Mandata")
                             PID(PID.Count - 1).AddActuator(pressFiltriMand)
-                        ElseIf xActivateFields("yesPressostatoFRipresa") AndAlso currentSection.UN = 2 Then
+                        ElseIf xActivateFields("yesPressostatoFRipresa") AndAlso currentSection.UN = manageUnit.Two Then
                             sectionsCode &= FiltersCode(currentSection)
                             myQE.AddActiveIO("DI", "Pressostato Filtri Ripresa-Espulsione")
                             numbPressFiltriRipresa = numbPressFiltriRipresa + 1 'incremento il numeratore
@@ -129,9 +129,9 @@ Partial Public Class MyMSR
                             pressFiltriRip.ActuatorSetPositionOnCO(0)
                             pressFiltriRip.AddActiveIO("Pressostato Filtri Ripresa-Espulsione")
                             PID(PID.Count - 1).AddActuator(pressFiltriRip)
-                        ElseIf xActivateFields("bPresePressFMandata") AndAlso currentSection.UN = 1 Then
+                        ElseIf xActivateFields("bPresePressFMandata") AndAlso currentSection.UN = manageUnit.One Then
                             sectionsCode &= GetDirectCode("", currentSection, "SondeTrasduttori", 1, "ylon", -1, "", False, "value")
-                        ElseIf xActivateFields("bPresePressFRipresa") AndAlso currentSection.UN = 2 Then
+                        ElseIf xActivateFields("bPresePressFRipresa") AndAlso currentSection.UN = manageUnit.Two Then
                             sectionsCode &= GetDirectCode("", currentSection, "SondeTrasduttori", 1, "ylon", -1, "", False, "value")
                         End If
                     End If
@@ -152,7 +152,7 @@ Partial Public Class MyMSR
 
                 Case "PTDF", "RTCF"
                     sectionsCode &= RecuperatorsCode(currentSection)
-                    If xActivateFields("yesPressostatoFMandata") AndAlso currentSection.UN = 1 Then ' me lo deve porre prima della batteria fredda
+                    If xActivateFields("yesPressostatoFMandata") AndAlso currentSection.UN = manageUnit.One Then ' me lo deve porre prima della batteria fredda
                         sectionsCode &= FiltersCode(currentSection)
                         myQE.AddActiveIO("DI", "Pressostato Filtri Rinnovo-Mandata")
                         numbPressFiltriMandata = numbPressFiltriMandata + 1 'incremento il numeratore
@@ -164,7 +164,7 @@ Partial Public Class MyMSR
                         pressRecMand.ActuatorSetPositionOnCO(-1)
                         pressRecMand.AddActiveIO("Pressostato Filtri Rinnovo-Mandata")
                         PID(PID.Count - 1).AddActuator(pressRecMand)
-                    ElseIf xActivateFields("yesPressostatoFRipresa") AndAlso currentSection.UN = 2 Then ' me lo deve porre prima della batteria fredda
+                    ElseIf xActivateFields("yesPressostatoFRipresa") AndAlso currentSection.UN = manageUnit.Two Then ' me lo deve porre prima della batteria fredda
                         sectionsCode &= FiltersCode(currentSection)
                         myQE.AddActiveIO("DI", "Pressostato Filtri Ripresa-Espulsione")
                         numbPressFiltriRipresa = numbPressFiltriRipresa + 1 'incremento il numeratore
@@ -208,7 +208,7 @@ Partial Public Class MyMSR
                     sectionsCode &= FanCode(currentSection)
 
                     If currentSection.Contains("Electrical switch for power circuit") Then
-                        If currentSection.UN = 1 Then
+                        If currentSection.UN = manageUnit.One Then
                             myQE.AddAccessories("Rappresentare sezionatore, di nostra fornitura, nella sezione di mandata")
                         Else 'attenzione quando devo abbandonare e fare la gestione delle due porte>>> qua deve ritornare un parametro cosi distinguo
                             myQE.AddAccessories("Rappresentare sezionatore, di nostra fornitura, nella sezione di ripresa")
@@ -229,10 +229,10 @@ Partial Public Class MyMSR
                                         End If
 
                                         If xActivateFields("bSauter") Then
-                                            If currentSection.UN = 1 Then
+                                            If currentSection.UN = manageUnit.One Then
                                                 If xActivateFields("bAirQualityRip") = False Then sectionsCode &= GetDirectCode("QAirTD", currentSection, "CablMont", 1)
                                             Else
-                                                If currentSection.UN = 2 Then
+                                                If currentSection.UN = manageUnit.Two Then
                                                     If xActivateFields("bAirQualityMan") = False Then sectionsCode &= GetDirectCode("QAirTD", currentSection, "CablMont", 1)
                                                 End If
                                             End If
@@ -254,7 +254,7 @@ Partial Public Class MyMSR
 
                         Dim text As String = "Mandata"
 
-                        If currentSection.UN = 2 Then
+                        If currentSection.UN = manageUnit.Two Then
                             text = "Ripresa"
                         End If
 
@@ -315,7 +315,7 @@ Partial Public Class MyMSR
 
                         sectionsCode &= GetDirectCode("", currentSection, "SondeTrasduttori", 1, levelCapillare, -1, "", True)
 
-                        If currentSection.UN = 1 Then 'INSERIMENTO OUTPUT RELE, COMUNQUE DEVO CONTATTARE COMMON
+                        If currentSection.UN = manageUnit.One Then 'INSERIMENTO OUTPUT RELE, COMUNQUE DEVO CONTATTARE COMMON
                             myQE.AddActiveIO("DI", "Termostato Antigelo Batteria Mandata")
                         End If
 
@@ -325,7 +325,7 @@ Partial Public Class MyMSR
                         ' each thermostat gets the next free number.
                         numbSondaT += 1
                         termostatoAntigelo.ActuatorSetNumber(numbSondaT)
-                        If currentSection.UN = 1 Then
+                        If currentSection.UN = manageUnit.One Then
                             termostatoAntigelo.AddActiveIO("Termostato Antigelo Batteria Mandata")
                         End If
 

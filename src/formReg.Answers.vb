@@ -39,8 +39,8 @@ Partial Public Class formReg
         SetUserLevel()
         ' Only 0, 1 and 3 are kept, and any other value falls back to 0. Example: a GD.MSR.id of
         ' "3" with an "RG " key gives 2 here, which becomes 0.
-        If (idLanguage = 0 Or idLanguage = 1 Or idLanguage = 3) = False Then
-            idLanguage = 0
+        If (idLanguage = LanguageSelection.Italiano Or idLanguage = LanguageSelection.English Or idLanguage = LanguageSelection.French) = False Then
+            idLanguage = LanguageSelection.Italiano
         End If
 
         ' These resets run before the validity checks, so they also apply when the function
@@ -94,13 +94,13 @@ Partial Public Class formReg
         ' values give 1.
         Select Case O.GetValue("HDR.PRO.lngid")
             Case 2
-                idLanguage = 0
+                idLanguage = LanguageSelection.Italiano
             Case 3
-                idLanguage = 1
+                idLanguage = LanguageSelection.English
             Case 4
-                idLanguage = 3
+                idLanguage = LanguageSelection.French
             Case Else
-                idLanguage = 1 'it
+                idLanguage = LanguageSelection.English
         End Select
     End Sub
 

@@ -126,17 +126,17 @@ Partial Public Class formReg
             Case Is = "Italian"
                 ' Reselecting the active language returns here before the full refresh and before
                 ' the configuration is marked not saved.
-                If SistemaAircalc.idLanguage = 0 Then Exit Sub
+                If SistemaAircalc.idLanguage = LanguageSelection.Italiano Then Exit Sub
                 SetLanguageIcon("C:\configurator\aircalc2\DAT10041\RES\MSR\iconItalian.png")
-                SistemaAircalc.idLanguage = 0
+                SistemaAircalc.idLanguage = LanguageSelection.Italiano
             Case Is = "English"
-                If SistemaAircalc.idLanguage = 1 Then Exit Sub
+                If SistemaAircalc.idLanguage = LanguageSelection.English Then Exit Sub
                 SetLanguageIcon("C:\configurator\aircalc2\DAT10041\RES\MSR\iconEnglish.png")
-                SistemaAircalc.idLanguage = 1
+                SistemaAircalc.idLanguage = LanguageSelection.English
             Case Is = "French"
-                If SistemaAircalc.idLanguage = 3 Then Exit Sub
+                If SistemaAircalc.idLanguage = LanguageSelection.French Then Exit Sub
                 SetLanguageIcon("C:\configurator\aircalc2\DAT10041\RES\MSR\iconFrance.png")
-                SistemaAircalc.idLanguage = 3
+                SistemaAircalc.idLanguage = LanguageSelection.French
         End Select
         ' This must run after idLanguage is updated, because the button texts and sizes are chosen
         ' from it.
@@ -219,9 +219,9 @@ Partial Public Class formReg
     Public Sub ChangeButtonsLang()
         ' Any id other than 0 or 3 falls back to the English texts.
         Select Case SistemaAircalc.idLanguage
-            Case 0
+            Case LanguageSelection.Italiano
                 translateVector = languageButtonTextIta
-            Case 3
+            Case LanguageSelection.French
                 translateVector = languageButtonTextFRA
             Case Else
                 translateVector = languageButtonTextENG
@@ -259,7 +259,7 @@ Partial Public Class formReg
 
         ' Ids other than 0, 1 and 3 keep the current sizes but are still re-anchored below.
         Select Case SistemaAircalc.idLanguage
-            Case 0
+            Case LanguageSelection.Italiano
                 btnReset.Size = New Size(131, 30)
                 btnPreviousConfig.Size = New Size(158, 30)
                 btnRecover.Size = New Size(215, 30)
@@ -269,7 +269,7 @@ Partial Public Class formReg
                 btnCompare.Size = New Size(154, 30)
                 btnExit.Size = New Size(70, 30)
                 btnSave.Size = New Size(80, 30)
-            Case 1
+            Case LanguageSelection.English
                 btnReset.Size = New Size(115, 30)
                 btnPreviousConfig.Size = New Size(170, 30)
                 btnRecover.Size = New Size(201, 30)
@@ -280,7 +280,7 @@ Partial Public Class formReg
                 btnExit.Size = New Size(70, 30)
                 btnSave.Size = New Size(80, 30)
 
-            Case 3
+            Case LanguageSelection.French
                 btnReset.Size = New Size(164, 30)
                 btnPreviousConfig.Size = New Size(233, 30)
                 btnRecover.Size = New Size(267, 30)

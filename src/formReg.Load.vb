@@ -240,15 +240,15 @@ Partial Public Class formReg
 
         'Added for bug 4587
         Select Case idLanguage
-            Case 0
+            Case LanguageSelection.Italiano
                 languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconItalian.png")
                 languageComboBox.Texts = "Italian"
                 Me.Refresh()
-            Case 1
+            Case LanguageSelection.English
                 languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconEnglish.png")
                 languageComboBox.Texts = "English"
                 Me.Refresh()
-            Case 3
+            Case LanguageSelection.French
                 languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconFrance.png")
                 languageComboBox.Texts = "French"
                 Me.Refresh()

@@ -231,9 +231,9 @@ Partial Public Class formReg
                 labelWarning.Visible = True
                 labelWarning.Symbol = 57441
                 labelWarning.AutoSize = True
-                If idLanguage = 0 Then labelWarning.Text = "Versione RG differente!"
-                If idLanguage = 1 Then labelWarning.Text = "Different RG Version!"
-                If idLanguage = 3 Then labelWarning.Text = "Version RG différente!"
+                If idLanguage = LanguageSelection.Italiano Then labelWarning.Text = "Versione RG differente!"
+                If idLanguage = LanguageSelection.English Then labelWarning.Text = "Different RG Version!"
+                If idLanguage = LanguageSelection.French Then labelWarning.Text = "Version RG différente!"
                 btnSave.Visible = True
             Else
                 labelWarning.Visible = False
