@@ -79,7 +79,7 @@ Partial Friend Class CCOMMON
 
         Select Case strTipoComando
             Case "VR"
-                If nPtc <> 0 Or nPto <> 0 Then ''#VP014#''
+                If nPtc <> 0 Or nPto <> 0 Then
                     If nPto <> 0 Then
                         bPTO = False
                         bPTC = True
@@ -100,7 +100,7 @@ Partial Friend Class CCOMMON
                 End If
 
             Case "VF"
-                If nPtc <> 0 Or nPto <> 0 Then ''#VP014#''
+                If nPtc <> 0 Or nPto <> 0 Then
                     If nPto <> 0 Then
                         bPTO = False
                         bPTC = True
@@ -131,7 +131,6 @@ Partial Friend Class CCOMMON
 
                 End If
                 If nFanptc Then
-                    '#VP035#'
                     bPTC = False
                     bPTO = False
                 End If
@@ -161,10 +160,10 @@ Partial Friend Class CCOMMON
 
             Case "S"
                 If bPTC Then
-                    FA_PTCPTO = "PTC" ' #VP029#
+                    FA_PTCPTO = "PTC"
                 Else
                     If bPTO Then
-                        FA_PTCPTO = "PTO" ' #VP029#
+                        FA_PTCPTO = "PTO"
                     Else
                         FA_PTCPTO = "0-0" ' APERTA
                     End If
@@ -251,7 +250,6 @@ Partial Friend Class CCOMMON
 
         ssClas = O.GetValue("SE.OUT.classkz")
 
-        ''#VP116''
         If ssClas.Trim = "FTH" Then
             nFabLen = O.GetValue("SE.CO1.OUT.flen")
             If nFabLen > 50 Then

@@ -168,7 +168,7 @@ Partial Friend Class CCOMMON
         If O.Execute("VFSHEETPAN") = 1 Then
             'boccaporto a parete QUADRATO
             dQmW = dH / 1000 * dW / 1000
-            If O.GetValue("SE.OUT.IntHeight") > 1240 Or oArg.Item(1) <> "PRS" Then  'deve essere PRS, spare #3798
+            If O.GetValue("SE.OUT.IntHeight") > 1240 Or oArg.Item(1) <> "PRS" Then  'deve essere PRS
                 dQmW = dQmW - iFans * (O.GetValue("SE.CO1.OUT.SizeA") / 1000 * O.GetValue("SE.CO1.OUT.SizeB") / 1000)
             End If
             ' The grille uses its own material (MatID2), not iMat.

@@ -110,7 +110,6 @@ Partial Public Class formReg
         SetLanguageAir()
         SetUserLevel()
 
-        'added for bug 4596
         treeV.LineColor = Color.Lime
 
         Select Case userLevel
@@ -238,7 +237,6 @@ Partial Public Class formReg
 
         labelWarning.Visible = False
 
-        'Added for bug 4587
         Select Case idLanguage
             Case LanguageSelection.Italiano
                 languageIcon.Image = Image.FromFile("C:\configurator\aircalc2\DAT10041\RES\MSR\iconItalian.png")
