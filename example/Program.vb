@@ -1,7 +1,6 @@
 ' The host example: plays the host's part for SELLENIX and no more. It loads the host data file,
 ' creates CMain, sets O, calls Startup, runs each command of its command line through Execute
 ' and prints what came back and what the command set in the host, then calls EndUp.
-Imports airCalcMacroWrapper
 
 Module Program
     Function Main(ByVal args() As String) As Integer

@@ -2,8 +2,6 @@
 ' user for a few values (numbers, or a choice from a list) and gives them back as one text.
 ' The text holds one "key;value" part per item, the parts joined by "§"; a stored text of that
 ' form preselects the values, and Cancel gives "".
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace AclMkrTools
 

@@ -4,7 +4,6 @@
 ' its Split before Visual Basic's own. The controls that formReg uses derive from the standard
 ' Windows Forms ones, with just the properties that it sets; their colours become the base
 ' control's colours, the symbol numbers are kept and not drawn.
-Imports System.Runtime.CompilerServices
 
 Namespace DrakeUI.Framework
     Public NotInheritable Class StringEx

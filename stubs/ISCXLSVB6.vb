@@ -3,9 +3,6 @@
 ' cells read and written by address ("B2", or a range such as "B11:B29" to fill) or by row and
 ' column from 1. As in Excel, a text that starts with ' is stored as text without it, and any
 ' other text that reads as a number is stored as that number.
-Imports System.Globalization
-Imports System.IO
-Imports ClosedXML.Excel
 
 Namespace ISCXLSVB6
     Public Class CXls

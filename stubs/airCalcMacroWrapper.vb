@@ -3,9 +3,6 @@
 ' given (values, host function answers, tables and lists, prices, weights and times) and answers
 ' the calls that SELLENIX makes from that data. LoadData reads the plain text host data file that
 ' the README describes.
-Imports System.Globalization
-Imports System.IO
-Imports System.Text.RegularExpressions
 
 Namespace airCalcMacroWrapper
 

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' CCOMMON part 1 (casing, coils, transport, humidifiers, dampers, recuperator codes): one test per purpose group, run through
 ''' CMain.Execute on data/ccommon1.txt (the host example's data).

@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Windows.Forms
-Imports ClosedXML.Excel
-
 ''' <summary>The commands of CMain's handlers, run through Execute as the host calls them.</summary>
 Public Class CMainTests
 

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Answers the next file dialog as a user would: types the file name into the box that has the
 ''' focus and presses Save, or presses Cancel when the name is Nothing.

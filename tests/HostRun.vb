@@ -1,6 +1,3 @@
-Imports System.IO
-Imports airCalcMacroWrapper
-
 ''' <summary>Plays the host's part for a test: loads a data file, creates CMain, sets O and calls Startup.</summary>
 Friend Class HostRun
     Public ReadOnly Host As New CAclMkrHelper

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>The MSR configurator dialog, opened by the host's MSROPEN.</summary>
 Public Class MsrTests
 
