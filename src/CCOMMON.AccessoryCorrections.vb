@@ -298,7 +298,7 @@ Partial Friend Class CCOMMON
         PRL_kz = O.GetValue("UN.SE+1.OUT.classkz")
         PRR_kz = O.GetValue("UN.SE-1.OUT.classkz")
         Aufbautyp = O.GetValue("SE.OUT.classkz")
-        If Aufbautyp = "PTD" OrElse Aufbautyp = "PTDF" OrElse Aufbautyp = "RT" OrElse Aufbautyp = "RTCF" Then
+        If Aufbautyp = "PTD" OrElse Aufbautyp = "PTDF" OrElse Aufbautyp = "RT" OrElse Aufbautyp = "RTC" OrElse Aufbautyp = "RTCF" Then
             Return -1
         End If
 

@@ -134,7 +134,7 @@ Partial Friend Class CCOMMON
                         width = width           ' Diventa Larghezza
                         height = Diff       ' Diventa Profondità
                         Length = Length          ' Diventa altezza
-                        weight = weight + (PosSsot + W_Pritavik)
+                        weight = PosSsot + W_Pritavik
 
                         sLog.Append(vbCrLf)
                         sLog.Append("Sotto+Ruota")
@@ -172,9 +172,9 @@ Partial Friend Class CCOMMON
                         sLog.Append(";Rot E" & DS_RUOTA_SPLIT)
 
                         DS_RUOTA_SPLIT = DS_RUOTA_SPLIT + 1
-                        width = width
+                        width = O.GetValue("DS.OUT.Width")
                         height = PosSol
-                        Length = Length
+                        Length = O.GetValue("DS.OUT.Length")
                         weight = PosSsot
 
                         sLog.Append(vbCrLf)
@@ -230,9 +230,9 @@ Partial Friend Class CCOMMON
                     ' run on across sets, from E1 to E6 with two sets.
                     For CONTA_PTU = 1 To CONTA_PTU_NUM
                         DS_RUOTA_SPLIT = DS_RUOTA_SPLIT + 1
-                        width = width / CONTA_PTU_NUM
+                        width = O.GetValue("DS.OUT.Width") / CONTA_PTU_NUM
                         height = PosSol
-                        Length = Length
+                        Length = O.GetValue("DS.OUT.Length")
                         weight = PosSsot / CONTA_PTU_NUM
 
                         sLog.Append(vbCrLf)
@@ -246,7 +246,7 @@ Partial Friend Class CCOMMON
                         sLog.Append(";Rec E" & DS_RUOTA_SPLIT)
 
                         DS_RUOTA_SPLIT = DS_RUOTA_SPLIT + 1
-                        width = width / CONTA_PTU_NUM
+                        width = O.GetValue("DS.OUT.Width") / CONTA_PTU_NUM
                         height = ALTS1
                         Length = Length
                         weight = PosSOp / CONTA_PTU_NUM
@@ -393,10 +393,9 @@ Partial Friend Class CCOMMON
                                     Select Case VALORE_FAB
                                         Case 102
 
-                                            ' A code shorter than five characters makes Substring
-                                            ' throw. The outer Catch then turns the whole result
-                                            ' into an empty string, not just this line.
-                                            Select Case VANOT.Substring(0, 5)
+                                            ' A code shorter than five characters matches none of
+                                            ' these.
+                                            Select Case Left(VANOT, 5)
 
                                                 Case "UE001", "UE003", "UE005", "UE008", "UE009", "UE010", "UE015", "UE018" ' Prodotto 1
                                                     width = 275
@@ -479,12 +478,12 @@ Partial Friend Class CCOMMON
 
                         End If
 
-                        If KzClassSe.Length > 0 AndAlso KzClassSe.Trim <> "?" Then
+                        If KzClassSe.Length > 0 AndAlso KzClassSe.Trim <> "?" AndAlso StringEx.Split(KzClassSe, "x", False).Length > 2 Then
                             CONTA_PROD = CONTA_PROD + 1
                             ' xvtstore is read as "LxWxH": the first field is length, the second
                             ' width and the third height. For example, "600x400x300" gives width
-                            ' 400, height 300 and length 600. Fewer than three fields throws, and
-                            ' the whole result becomes empty.
+                            ' 400, height 300 and length 600. With fewer than three fields no VT
+                            ' line is written.
                             width = StringEx.Split(KzClassSe, "x", False)(1)
                             height = StringEx.Split(KzClassSe, "x", False)(2)
                             Length = StringEx.Split(KzClassSe, "x", False)(0)

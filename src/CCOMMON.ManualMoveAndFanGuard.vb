@@ -147,7 +147,7 @@ Public Function FA_FanGuard(oArg As Object) As Object
     If O.GetValue("UN.SE-2.OUT.classkz") = "F" AndAlso O.GetValue("UN.SE-2.CO1.OUT.classkz") = "CFT" Then   
       Select Case O.GetValue("UN.SE-1.OUT.classkz")  
         Case "L","UM"  
-          If O.GetValue("UN.SE-1.CO1.OUT.fhnd") = "1" Then
+          If O.GetValue("UN.SE-2.CO1.OUT.fhnd") = "1" Then
             If verNV = False Then result = True
           End If
       End Select  
@@ -155,7 +155,7 @@ Public Function FA_FanGuard(oArg As Object) As Object
     If O.GetValue("UN.SE-2.OUT.classkz") = "FTH" Then  
       Select Case O.GetValue("UN.SE-1.OUT.classkz")  
         Case "L","UM"  
-          If O.GetValue("UN.SE-2.CO1.OUT.fhnd") = "1" Then
+          If O.GetValue("UN.SE-2.CO2.OUT.fhnd") = "1" Then
             If verNV = False Then result = True
           End If
       End Select  

@@ -93,7 +93,7 @@ Partial Friend Class CCOMMON
         Else
             ' The length is the third comma-separated field. For example, "a,b,350" gives 350,
             ' which is over 300.
-            If Split(sPointString, ",", , CompareMethod.Binary).Count > 1 Then
+            If Split(sPointString, ",", , CompareMethod.Binary).Count > 2 Then
                 dLunPaso = Split(sPointString, ",", , CompareMethod.Binary)(2)
                 ' A value starting with "." gets a leading "0," so that CInt, which parses with
                 ' the current culture, reads it as a fraction. CInt then rounds to a whole number.

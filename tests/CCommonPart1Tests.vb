@@ -68,7 +68,7 @@ Public Class CCommonPart1Tests
         Assert.Equal(13600, h.Run("FA_MisureMax", "L"))
         Assert.Equal(0, h.Run("FA_MisureMax", "X"))
         Dim sSplit As String = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
-        Assert.Equal({"Sotto+Ruota; 1500; 1800; 1534; 1450;0; 2400;Rot E1", "Sopra; 1500; 893; 1534; 350;0; 2400;Rot E2"},
+        Assert.Equal({"Sotto+Ruota; 1500; 1800; 1534; 550;0; 2400;Rot E1", "Sopra; 1500; 893; 1534; 350;0; 2400;Rot E2"},
                      sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
         ' Without the compressor's position the unit ships whole, with the parts of DS.SE's sections.
         h.Host.Values("SC21.INP.PosZ") = 0.0
@@ -76,6 +76,32 @@ Public Class CCommonPart1Tests
         sSplit = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
         Assert.Equal({"; 1500; 1870; 1534; 900;0; 2400;DS 1", "PROD; 275; 712; 365; 22;0; 2400;Prod E1",
                       "Lupo; 300; 500; 800; 99;0; 2400;Lupo E2", "VT; 400; 300; 600; 99;0; 2400;VanoT E3"},
+                     sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+        ' A product code of three characters matches no product, and a room size without its height gives no line.
+        h.Host.Values("SE5.CO1.OUT.code") = "UE1"
+        h.Host.Values("SE6.CAD.xvtstore") = "600x400"
+        sSplit = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
+        Assert.Equal({"; 1500; 1870; 1534; 900;0; 2400;DS 1", "PROD; 1500; 1870; 1534; 900;0; 2400;Prod E1", "Lupo; 300; 500; 800; 99;0; 2400;Lupo E2"},
+                     sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+    End Sub
+
+    <Fact>
+    Public Sub SplitPackagesKeepTheUnitSize()
+        Dim h = Host()
+        ' A 2000 high unit: the 600 wheel and the lower part are over the truck's 2700, so the wheel ships alone.
+        h.Host.Values("DS.OUT.Height") = 2000.0
+        h.Host.Values("DS.SE1.CO1.OUT.height") = 600.0
+        Dim sSplit As String = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
+        Assert.Equal({"Ruota; 600; 600; 400; 200;0; 2400;Rot E1", "Sotto; 1500; 857; 1534; 350;0; 2400;Rot E2", "Sopra; 1500; 1193; 1534; 350;0; 2400;Rot E3"},
+                     sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+        ' A plate of 1500 x 800 in a unit 2600 wide ships as two sets, each half the unit's width.
+        h.Host.Values("DS.SE1.OUT.ClassKz") = "PTD"
+        h.Host.Values("DS.OUT.Width") = 2600.0
+        h.Host.Values("DS.SE1.CO1.OUT.ptuk") = 1500.0
+        h.Host.Values("DS.SE1.CO1.OUT.ptul") = 800.0
+        sSplit = h.Run("DSEXPORTSPLIT", "1", "0", "0", "2400")
+        Assert.Equal({"Sotto1; 1300; 857; 1534; 175;0; 2400;Rec E1", "Sopra1; 1300; 1193; 1534; 175;0; 2400;Rec E2", "Piastra1; 400; 1500; 1500; 100;0; 2400;Rec E3",
+                      "Sotto2; 1300; 857; 1534; 175;0; 2400;Rec E4", "Sopra2; 1300; 1193; 1534; 175;0; 2400;Rec E5", "Piastra2; 400; 1500; 1500; 100;0; 2400;Rec E6"},
                      sSplit.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
@@ -140,6 +166,8 @@ Public Class CCommonPart1Tests
         Using oBoxes As New MessageBoxAnswer("OK")
             Assert.Equal(0, h.Run("FA_Piano_Due"))
             Assert.Equal(False, h.Run("FA_PianoDue", "SE"))
+            h.Host.Values("SE.CAD.npoint") = "0,350"
+            Assert.Equal(False, h.Run("FA_PianoDue", "SE"))
             Assert.Equal(0, oBoxes.Count) ' no "Error on execute macro"
         End Using
         h.Host.Values("SE.CAD.npoint") = "0,0,350"
@@ -172,6 +200,18 @@ Public Class CCommonPart1Tests
         Assert.Equal(2, h.Run("FA_SECOUNT", "SE", "VF,VR"))
         h.Host.Functions("GETACTID;SE") = 3.0
         Assert.Equal(0, h.Run("FA_SECOUNT", "SE", "VF,VR"))
+    End Sub
+
+    <Fact>
+    Public Sub MicrowaveNextToAFanButNotInARecoverySection()
+        Dim h = Host()
+        h.Host.Functions("GETACTID;RT") = 1.0
+        h.Host.Values("UN.SE+1.OUT.classkz") = "VF"
+        h.Host.Values("SE.OUT.classkz") = "RTC"
+        Assert.Equal(-1, h.Run("SetMicroNearFan"))
+        h.Host.Values("SE.OUT.classkz") = "S"
+        Assert.Equal(1, h.Run("SetMicroNearFan"))
+        Assert.Equal({"ACADD;RT1;501;1;MICRO;"}, h.Host.Scripts)
     End Sub
 
     <Fact>

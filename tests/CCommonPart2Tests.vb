@@ -131,6 +131,19 @@ Public Class CCommonPart2Tests
         Dim h = Host()
         Assert.False(h.Run("FA_FanGuard"))
         Assert.Equal({"ACADD;CO3;1167;1;INLETVF;"}, h.Host.Scripts)
+        ' Two back, past an L section: the hand of the CFT fan, then of the FTH section's second component.
+        h.Host.Values("UN.SE-1.OUT.classkz") = "L"
+        h.Host.Values("UN.SE-1.CO1.OUT.fhnd") = "0"
+        h.Host.Values("UN.SE-2.OUT.classkz") = "F"
+        h.Host.Values("UN.SE-2.CO1.OUT.classkz") = "CFT"
+        h.Host.Values("UN.SE-2.CO1.OUT.fhnd") = "1"
+        h.Run("FA_FanGuard")
+        Assert.Equal(2, h.Host.Scripts.Count)
+        h.Host.Values("UN.SE-2.OUT.classkz") = "FTH"
+        h.Host.Values("UN.SE-2.CO1.OUT.fhnd") = "0"
+        h.Host.Values("UN.SE-2.CO2.OUT.fhnd") = "1"
+        h.Run("FA_FanGuard")
+        Assert.Equal(3, h.Host.Scripts.Count)
         Assert.False(h.Run("FA_PTS_AfterFan", "value"))
         h.Host.Values("UN.SE-1.OUT.classkz") = "L"
         h.Host.Values("UN.SE-2.OUT.classkz") = "VF"
