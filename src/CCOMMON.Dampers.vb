@@ -341,9 +341,9 @@ Partial Friend Class CCOMMON
 
     Public Function FA_Piano_Due(ByVal oArg As Object) As Object
         Dim piano = O.GetValue("SE.CAD.npoint")
-        ' The third comma-separated field of npoint is used, so at least three fields must be
-        ' present.
-        Dim rif = Split(piano, ",")(2)
+        ' The third comma-separated field of npoint is used; without one the result is 0.
+        Dim rif = ""
+        If Split(piano, ",").Count > 2 Then rif = Split(piano, ",")(2)
         Dim alt As Integer = 0
         If rif.StartsWith(".") Then
             rif = "0," & rif.Substring(1)

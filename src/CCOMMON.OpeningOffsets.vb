@@ -93,9 +93,9 @@ Partial Class CCOMMON
                     Else
                         stB = -20 : stA = 5
                         If iH <> 0 Then
-                            ' Uses the third comma-separated field of SE.CAD.npoint. Fewer than
-                            ' three fields throws here.
-                            repoly1 = O.ToVal(Split(O.GetValue("SE.CAD.npoint").ToString(), ",")(2))
+                            ' Uses the third comma-separated field of SE.CAD.npoint; without one
+                            ' it counts as 0.
+                            If Split(O.GetValue("SE.CAD.npoint").ToString(), ",").Count > 2 Then repoly1 = O.ToVal(Split(O.GetValue("SE.CAD.npoint").ToString(), ",")(2))
                             If repoly1 > 300 Then IsBigOpening = True
                             ' On PTD/RTC walls in fmode 3, RePos "23" or "13" also marks a big
                             ' opening. On other walls, any BFRAMEB accessory group clears the

@@ -167,6 +167,7 @@ Public Class CCommonPart1Tests
             Assert.Equal(0, h.Run("FA_Piano_Due"))
             Assert.Equal(False, h.Run("FA_PianoDue", "SE"))
             h.Host.Values("SE.CAD.npoint") = "0,350"
+            Assert.Equal(0, h.Run("FA_Piano_Due"))
             Assert.Equal(False, h.Run("FA_PianoDue", "SE"))
             Assert.Equal(0, oBoxes.Count) ' no "Error on execute macro"
         End Using
